@@ -545,7 +545,7 @@ Partial Public Class wcPortfolioSet
 
     Private Sub ShowMsgBoxAlert(ByVal oSymbol As clsSymbol)
         Try
-
+            MessageBox.Show("The quantity " & tbQty.Text & " entered for " & oSymbol.Symbol & " was not accepted.", "Portfolio SET", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub ShowMsgBoxAlert", ex.Message)
         End Try

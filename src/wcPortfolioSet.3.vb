@@ -1,6 +1,6 @@
-Imports OnlineAsset.Libraries.StockGridView
-Imports OnlineAsset.Libraries.WebService
-Imports OnlineAsset.Libraries.BroadcastMsg
+Imports TorneRel.Libraries.StockGridView
+Imports TorneRel.Libraries.WebService
+Imports TorneRel.Libraries.BroadcastMsg
 
 Partial Public Class wcPortfolioSet
     Inherits UserControl
@@ -16,8 +16,8 @@ Partial Public Class wcPortfolioSet
             Dim byLine As Byte = 2
             Select Case eColumnType
                 Case ColType.Last
-                    Dim col As OnlineAsset.Libraries.StockGridView.clsColumn
-                    Dim colSell As OnlineAsset.Libraries.StockGridView.clsColumn
+                    Dim col As TorneRel.Libraries.StockGridView.clsColumn
+                    Dim colSell As TorneRel.Libraries.StockGridView.clsColumn
                     Dim dblPL As Double
                     Dim dblPerPL As Double
                     '-------Last-----------
@@ -99,8 +99,8 @@ Partial Public Class wcPortfolioSet
 
 
                 Case ColType.Sell
-                    Dim col As OnlineAsset.Libraries.StockGridView.clsColumn
-                    Dim colSell As OnlineAsset.Libraries.StockGridView.clsColumn
+                    Dim col As TorneRel.Libraries.StockGridView.clsColumn
+                    Dim colSell As TorneRel.Libraries.StockGridView.clsColumn
                     Dim strSellPrice As String
                     Dim dblSellPL As Double
                     Dim dblSelPerPL As Double
@@ -376,7 +376,7 @@ Partial Public Class wcPortfolioSet
                 .SortColor = oSortHeaderBgColor
                 ' Each width is a percentage of the PictureBox width. For example, 12 percent of
                 ' 800 px gives 96 px. Columns take their positions from the order they are added,
-                ' and arrColName(7) is added before arrColName(6).
+                ' so they are added in index order.
                 .AddColumn(arrColName(1), CInt(Math.Round((arrColWidth(1) * PictureBox1.Width / 100))))
                 .InitialEditColumn(arrColName(1), CStr(Math.Round((arrColWidth(1) * PictureBox1.Width / 100))))
                 .AddColumn(arrColName(2), CInt(Math.Round((arrColWidth(2) * PictureBox1.Width / 100))))
@@ -387,10 +387,10 @@ Partial Public Class wcPortfolioSet
                 .InitialEditColumn(arrColName(4), CStr(Math.Round((arrColWidth(4) * PictureBox1.Width / 100))))
                 .AddColumn(arrColName(5), CInt(Math.Round((arrColWidth(5) * PictureBox1.Width / 100))))
                 .InitialEditColumn(arrColName(5), CStr(Math.Round((arrColWidth(5) * PictureBox1.Width / 100))))
-                .AddColumn(arrColName(7), CInt(Math.Round((arrColWidth(7) * PictureBox1.Width / 100))))
-                .InitialEditColumn(arrColName(7), CStr(Math.Round((arrColWidth(7) * PictureBox1.Width / 100))))
                 .AddColumn(arrColName(6), CInt(Math.Round((arrColWidth(6) * PictureBox1.Width / 100))))
                 .InitialEditColumn(arrColName(6), CStr(Math.Round((arrColWidth(6) * PictureBox1.Width / 100))))
+                .AddColumn(arrColName(7), CInt(Math.Round((arrColWidth(7) * PictureBox1.Width / 100))))
+                .InitialEditColumn(arrColName(7), CStr(Math.Round((arrColWidth(7) * PictureBox1.Width / 100))))
                 .AddColumn(arrColName(8), CInt(Math.Round((arrColWidth(8) * PictureBox1.Width / 100))))
                 .InitialEditColumn(arrColName(8), CStr(Math.Round((arrColWidth(8) * PictureBox1.Width / 100))))
                 .AddColumn(arrColName(9), CInt(Math.Round((arrColWidth(9) * PictureBox1.Width / 100))))

@@ -648,8 +648,6 @@ Partial Public Class wcPortfolioSet
     Public arrColWidth() As Double = {0, 11, 10, 11, 15, 10, 10, 8.9, 12, 7.9, 7, 7}
     Public arrColName() As String = {"No.", "Symbol", "Price", "Qty", "Cost", "Last", "SellPrice", "PortChg", "P/L", "%P/L", "Lower", "Upper"}
 
-    Dim WebService As New TorneRel.Libraries.WebService.wsRef.Service
-    Dim load_ws As New TorneRel.Libraries.WebService.wsRef.Service
     Dim FlagGetWs As Boolean = True
 
     Private oMsg As New TorneRel.Libraries.BroadcastMsg.Message

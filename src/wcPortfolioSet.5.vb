@@ -463,6 +463,7 @@ Partial Public Class wcPortfolioSet
     Private Sub InitialHtmlBody()
 
         Try
+            SetHtmlBody()
             frmDescription = New frmDescription
             bgInitialHtmlBody = New System.ComponentModel.BackgroundWorker
             AddHandler bgInitialHtmlBody.DoWork, AddressOf bgInitialHtmlBody_DoWork

@@ -429,7 +429,7 @@ Partial Public Class wcPortfolioSet
             End If
         End If
     End Sub
-    Private Sub ws_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles ws.ReturnValueCompleted
+    Private Sub ws_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles WebService.ReturnValueCompleted
         Try
             Dim CompareColor As Color, Last As Double, Chg As Double, Ceiling As Double, Floor As Double
             Dim oSymbols As clsSymbol, PrevClose As Double, TotalCost As Double, TotalPerPLLast As Double

@@ -1,4 +1,4 @@
-Imports OnlineAsset.Libraries.StockGridView
+Imports TorneRel.Libraries.StockGridView
 
 Partial Public Class wcPortfolioSet
     Inherits System.Windows.Forms.UserControl

@@ -34,8 +34,8 @@ Partial Class wcPortfolioSet
     Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents tsbtnDetailsCM As System.Windows.Forms.ToolStripButton
     Public WithEvents oGridlist As TorneRel.Libraries.StockGridView.StockGridList
-    Private WithEvents WebService As TorneRel.Libraries.WebService.wsRef.Service
-    Private WithEvents load_ws As TorneRel.Libraries.WebService.wsRef.Service
+    Private WithEvents WebService As New TorneRel.Libraries.WebService.wsRef.Service
+    Private WithEvents load_ws As New TorneRel.Libraries.WebService.wsRef.Service
 
     Public Event Drag As DragEventHandler
     Public Event Activated As ActivatedEventHandler
