@@ -414,6 +414,7 @@ Partial Public Class wcPortfolioSet
                 InitialHtmlBody()
                 ' The saved list is applied last, after rows and columns are set up.
                 If strSymbolList <> "" Then
+                    SetNewFormat()
                     RunSymbolList(strSymbolList)
                 End If
             End If

@@ -243,6 +243,8 @@ Partial Class wcPortfolioSet
     Public Property SymbolList As String
         Get
             If bLoaded Then
+                oListOfSymbols.VatRate = dblVat
+                oListOfSymbols.CostMargin = dblCM
                 strSymbolList = oListOfSymbols.GetSymbolList()
             End If
             Return strSymbolList
