@@ -4,6 +4,7 @@
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports prjPortfolioSet
 
@@ -174,5 +175,88 @@ Public Class Host
     Public Sub Dispose() Implements IDisposable.Dispose
         Form.Dispose()
         Pump()
+    End Sub
+End Class
+
+''' <summary>
+''' An HTTP peer on 127.0.0.1 that records each request it gets and answers it with a SOAP reply
+''' holding Result, in the SOAP version of the request; a silent one never answers.
+''' </summary>
+Public Class Recorder
+    Implements IDisposable
+
+    Public ReadOnly Port As Integer
+    Public ReadOnly Requests As New Concurrent.ConcurrentQueue(Of String)
+    Private ReadOnly oListener As TcpListener
+
+    Public Sub New(ByVal Result As String, Optional ByVal Silent As Boolean = False)
+        oListener = New TcpListener(IPAddress.Loopback, 0)
+        oListener.Start()
+        Port = CType(oListener.LocalEndpoint, IPEndPoint).Port
+        Dim oWorker As New Thread(Sub() Serve(Result, Silent))
+        oWorker.IsBackground = True
+        oWorker.Start()
+    End Sub
+
+    Private Sub Serve(ByVal Result As String, ByVal Silent As Boolean)
+        Try
+            Do
+                Dim oClient As TcpClient = oListener.AcceptTcpClient()
+                Dim oStream As NetworkStream = oClient.GetStream()
+                Dim oBytes As New List(Of Byte)
+                Dim strText As String = ""
+                Do
+                    Dim intByte As Integer = oStream.ReadByte()
+                    If intByte < 0 Then Exit Do
+                    oBytes.Add(CByte(intByte))
+                    strText = Text.Encoding.UTF8.GetString(oBytes.ToArray())
+                    Dim intHead As Integer = strText.IndexOf(vbCrLf & vbCrLf)
+                    If intHead > 0 Then
+                        Dim oLength As Match = Regex.Match(strText, "Content-Length: *(\d+)", RegexOptions.IgnoreCase)
+                        If oBytes.Count >= Text.Encoding.UTF8.GetByteCount(strText.Substring(0, intHead + 4)) + CInt(oLength.Groups(1).Value) Then Exit Do
+                    End If
+                Loop
+                Requests.Enqueue(strText)
+                If Silent Then Continue Do
+                Dim bSoap12 As Boolean = strText.Contains("application/soap+xml")
+                Dim strEnvelope As String = If(bSoap12, "http://www.w3.org/2003/05/soap-envelope", "http://schemas.xmlsoap.org/soap/envelope/")
+                Dim strBody As String = "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""" & strEnvelope & """><soap:Body><ReturnValueResponse xmlns=""http://tempuri.org/""><ReturnValueResult>" & Result & "</ReturnValueResult></ReturnValueResponse></soap:Body></soap:Envelope>"
+                Dim arrBody() As Byte = Text.Encoding.UTF8.GetBytes(strBody)
+                Dim strHead As String = "HTTP/1.1 200 OK" & vbCrLf & "Content-Type: " & If(bSoap12, "application/soap+xml", "text/xml") & "; charset=utf-8" & vbCrLf & "Content-Length: " & arrBody.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf
+                Dim arrHead() As Byte = Text.Encoding.ASCII.GetBytes(strHead)
+                oStream.Write(arrHead, 0, arrHead.Length)
+                oStream.Write(arrBody, 0, arrBody.Length)
+                oClient.Close()
+            Loop
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        oListener.Stop()
+    End Sub
+End Class
+
+''' <summary>
+''' Closes each message box shown while it runs, keeping the text of its fields.
+''' </summary>
+Public Class MessageBoxCloser
+    Implements IDisposable
+
+    Public ReadOnly Texts As New List(Of String)
+    Private WithEvents oTimer As New Windows.Forms.Timer With {.Interval = 50, .Enabled = True}
+
+    Private Sub oTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles oTimer.Tick
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If oForm.GetType().Name.Contains("MessageBox") Then
+                Dim oFields = oForm.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
+                Texts.Add(oForm.Text & ": " & String.Join(" ", oFields.Select(Function(f) TryCast(f.GetValue(oForm), String)).Where(Function(t) t IsNot Nothing)))
+                oForm.Close()
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        oTimer.Dispose()
     End Sub
 End Class

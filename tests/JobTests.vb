@@ -340,3 +340,33 @@ Public Class JobTests
         End Using
     End Sub
 End Class
+
+Public Class ServiceTests
+
+    <Fact>
+    Public Sub Job20_ServiceSettingsReachBothClientsAndTheirRequests()
+        ' One reply for both requests: PTT, then an empty entry for the portfolio's blank row.
+        Using r As New Recorder("34.50;0.25;44.50;24.00;0;34.25|"), h As New Host(Url:="http://quotes.invalid/svc")
+            With h.Control
+                .SetIProxy = New Net.WebProxy("http://127.0.0.1:" & r.Port & "/")
+                .KeyAuth = "K-20"
+                .SetMySoapVersion = Web.Services.Protocols.SoapProtocolVersion.Soap12
+                .SetMyHttpVersion = Net.HttpVersion.Version10
+                .SetMyKeepAlive = False
+            End With
+            h.EnterSymbol(2, "PTT")
+            Assert.Equal(34.5, CDbl(h.Cell(2, 5)))
+            h.Control.SymbolList = "PTT;#2;PTT;10.00;100.00;0.00;100.00;;|3;;0.00;0.00;0.00;0.00;;#7;0.2578"
+            Assert.True(Host.WaitFor(Function() r.Requests.Count = 2))
+            For Each strRequest As String In r.Requests
+                Assert.StartsWith("POST http://quotes.invalid/svc HTTP/1.0", strRequest)
+                Assert.Contains("application/soap+xml", strRequest)
+                Assert.DoesNotContain("keep-alive", strRequest.ToLower())
+                Assert.Contains("<key>K-20</key>", strRequest)
+                Assert.Contains("<code>034</code>", strRequest)
+            Next
+            Assert.Contains("<symbol>PTT;</symbol>", r.Requests.Last())
+            Assert.Equal(0, h.Count("SendErrorMsg"))
+        End Using
+    End Sub
+End Class
