@@ -383,8 +383,8 @@ Partial Public Class wcPortfolioSet
                         ' to CheckStepAgian and no quote is requested.
                         If strKeyCode = "" Then
                             ClearDataInRow()
-                            CheckStepAgian()
                             CheckRemoveLowerUpper(intCurRow)
+                            CheckStepAgian()
                         Else
                             If CheckInAutoComplete(strKeyCode) = False Then
                                 CheckStepAgian()
@@ -614,8 +614,8 @@ Partial Public Class wcPortfolioSet
                     strKeyCode = ComboBox_AutoComplete.Text.ToUpper
                     If strKeyCode = "" Then
                         ClearDataInRow()
-                        CheckStepAgian()
                         CheckRemoveLowerUpper(intCurRow)
+                        CheckStepAgian()
                     Else
                         If CheckInAutoComplete(strKeyCode) = False Then
                             CheckStepAgian()

@@ -217,6 +217,7 @@ Public Class JobTests
                 Assert.Equal("", h.Cell(2, c))
             Next
             Assert.Contains("RemoveAlert PTT|<=", h.Events)
+            Assert.Equal(2, h.Count("RemoveAlert"))
             Assert.Equal("0.00", h.Tool("tstxtTotalCost").Text)
             Assert.Equal("0.00", h.Tool("tstxtTotalPL").Text)
             Assert.Equal("", h.Control.SymbolList.Split("#"c)(0).Replace(";", ""))
