@@ -16,10 +16,29 @@ Public Module Program
         oPortfolio = New wcPortfolioSet With {.Dock = DockStyle.Fill}
         oForm.Controls.Add(oPortfolio)
 
-        With oPortfolio
-            .URL = strUrl
+        SetUp(oPortfolio, strUrl, 20, Path.GetTempPath())
+        oPortfolio.LoadControl()
+        If strFile <> "" AndAlso File.Exists(strFile) Then oPortfolio.SymbolList = File.ReadAllText(strFile).Trim()
+
+        AddHandler oForm.KeyDown, AddressOf Form_KeyDown
+        oForm.KeyPreview = True
+        AddHandler oForm.FormClosing,
+            Sub()
+                If strFile <> "" Then File.WriteAllText(strFile, oPortfolio.SymbolList)
+                Console.WriteLine(oPortfolio.GetReport("Example"))
+            End Sub
+        AddHandler oForm.Shown, Sub() StartFeed(oForm)
+        Application.Run(oForm)
+    End Sub
+
+    ''' <summary>
+    ''' The host's settings: service, rows, fonts, colours, and the symbols the control accepts.
+    ''' </summary>
+    Public Sub SetUp(ByVal oControl As wcPortfolioSet, ByVal Url As String, ByVal Rows As Integer, ByVal Folder As String)
+        With oControl
+            .URL = Url
             .KeyAuth = "EXAMPLE"
-            .Rows = 20
+            .Rows = Rows
             .FontName = "Tahoma"
             .FontSize = 9
             .UpColor = Color.Green
@@ -39,23 +58,11 @@ Public Module Program
             .AutoComplete = True
             .Flash = True
             .ToolTip = True
-            .Path = Path.GetTempPath()
+            .Path = Folder
             ' The control accepts only symbols that the quote service lists.
             Dim strQuotes As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "quotes.txt")
             .ComBoBox.AutoCompleteCustomSource.AddRange(File.ReadAllLines(strQuotes).Where(Function(l) l.Contains(";")).Select(Function(l) l.Split(";"c)(0)).ToArray())
-            .LoadControl()
-            If strFile <> "" AndAlso File.Exists(strFile) Then .SymbolList = File.ReadAllText(strFile).Trim()
         End With
-
-        AddHandler oForm.KeyDown, AddressOf Form_KeyDown
-        oForm.KeyPreview = True
-        AddHandler oForm.FormClosing,
-            Sub()
-                If strFile <> "" Then File.WriteAllText(strFile, oPortfolio.SymbolList)
-                Console.WriteLine(oPortfolio.GetReport("Example"))
-            End Sub
-        AddHandler oForm.Shown, Sub() StartFeed(oForm)
-        Application.Run(oForm)
     End Sub
 
     ''' <summary>

@@ -1,4 +1,4 @@
-' Test helper: a Form hosting wcPortfolioSet set up as the example host does, against the
+' Test helper: a Form hosting wcPortfolioSet set up by the example host's own SetUp, against the
 ' stand-in quote server, with the control's events recorded and the user's mouse and keys
 ' raised on the editors the control exposes.
 Imports System.Net
@@ -47,30 +47,7 @@ Public Class Host
         Form = New Form With {.Width = 1100, .Height = 500}
         Control = New wcPortfolioSet With {.Dock = DockStyle.Fill}
         Form.Controls.Add(Control)
-        With Control
-            .URL = If(Url, ServerUrl())
-            .KeyAuth = "TEST"
-            .Rows = 5
-            .FontName = "Tahoma"
-            .FontSize = 9
-            .UpColor = Color.Green
-            .DownColor = Color.Red
-            .NoChgColor = Color.Goldenrod
-            .CeilingColor = Color.DarkCyan
-            .FloorColor = Color.DeepPink
-            .NormalColor = Color.Black
-            .ValueColor = Color.Navy
-            .VolumeColor = Color.Teal
-            .HeaderBgColor = Color.SteelBlue
-            .FontHeaderColor = Color.White
-            .BgColor = Color.White
-            .GridColor = Color.Silver
-            .FlashColor = Color.Yellow
-            .BgLinkColor = Color.LightYellow
-            .AutoComplete = True
-            .Path = Folder
-            .ComBoBox.AutoCompleteCustomSource.AddRange(File.ReadAllLines(QuotesFile).Select(Function(l) l.Split(";"c)(0)).ToArray())
-        End With
+        Example.Program.SetUp(Control, If(Url, ServerUrl()), 5, Folder)
         AddHandler Control.SendErrorMsg, Sub(n, m) Events.Add("SendErrorMsg " & n.Trim() & ": " & m)
         AddHandler Control.ItemChange, Sub(p, i, s, pr, q, sp, sq, lo, up, v, c) Events.Add("ItemChange " & String.Join("|", i, s, pr, q, sp, sq, lo, up, v, c))
         AddHandler Control.AlertSetting, Sub(i, r, s, p, o, v, m) Events.Add("AlertSetting " & String.Join("|", i, r, s, p, o, v))

@@ -151,7 +151,6 @@ Public Class JobTests
     <Fact>
     Public Sub Job09_LiveLastPriceUpdatesTheRowAndTotals()
         Using h As New Host()
-            h.Control.Flash = True
             h.Buy(2, "PTT", "10", "100")
             h.Control.DataIn("LE|PTT|35.50|1.25|34.25|0|0|0|0|44.50|24.00|0")
             Assert.Equal(35.5, CDbl(h.Cell(2, 5)))
@@ -278,7 +277,6 @@ Public Class JobTests
     <Fact>
     Public Sub Job16_MouseEventsReachTheHost()
         Using h As New Host()
-            h.Control.ToolTip = True
             h.EnterSymbol(2, "PTT")
             h.Events.Clear()
             h.Mouse("MouseDown", 2, 1, MouseButtons.Right)
