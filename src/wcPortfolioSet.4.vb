@@ -209,7 +209,7 @@ Partial Public Class wcPortfolioSet
             Dim strSellChg As String = ""
             Dim Value As String = ""
 
-            For Row As Byte = 0 To oListOfSymbols.Symbols.Count - 1
+            For Row As Integer = 0 To oListOfSymbols.Symbols.Count - 1
                 Dim temp As clsSymbol
                 temp = oListOfSymbols.Symbols(Row)
 
@@ -307,7 +307,8 @@ Partial Public Class wcPortfolioSet
             Dim newstr2 As String = ""
 
             ' Footer cells: 1 TOTAL, 2 VAT, 3 CM, 4 total cost, 8 and 9 the current mode's P/L
-            ' totals, 7, 10 and 11 blank pads; columns 5, 6 and any beyond 11 write nothing.
+            ' totals, 5, 7, 10 and 11 blank pads; column 6 and any beyond 11 write nothing, so each
+            ' footer cell sits under the row cell of the same figure.
             For col As Byte = 1 To oGridlist.Cols
 
                 If col = 1 Then
@@ -358,7 +359,7 @@ Partial Public Class wcPortfolioSet
                     newstr2 = Total.ToString("#,##0.00")
                     newstr2 = PackString(newstr2, PackText)
                     strData = strData & newstr2 & vbTab
-                ElseIf col = 7 Or col = 11 Or col = 10 Then
+                ElseIf col = 5 Or col = 7 Or col = 11 Or col = 10 Then
                     newstr2 = ""
                     newstr2 = PackString(newstr2, PackText)
                     strData = strData & newstr2 & vbTab
