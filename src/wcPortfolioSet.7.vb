@@ -499,7 +499,7 @@ Partial Public Class wcPortfolioSet
                             oSymbol.SellPrice = CStr(strValue)
                             oListOfSymbols.Symbols(intIndex) = oSymbol
 
-                            CalCulateTotalSell(strVolumn, strValue)
+                            CalCulateTotalSell(0, strValue)
                         Else
                             tbSellQty.Visible = False
                             tbSellPrice.Visible = False

@@ -95,6 +95,11 @@ Public Class JobTests
             Host.Type(h.Editor("tbSellQty"), "50")
             Assert.Equal(-454.28, CDbl(h.Cell(2, 8)))
             Assert.Equal("-454.28", h.Tool("tstxtTotalPL").Text)
+            ' A sell quantity that is not a number is taken as 0.
+            h.Editor("tbSellQty").Visible = True
+            Host.Type(h.Editor("tbSellQty"), "abc")
+            Assert.Equal(0, CDbl(h.Cell(2, 8)))
+            Assert.Equal("0.00", h.Tool("tstxtTotalPL").Text)
             Assert.Equal(0, h.Count("SendErrorMsg"))
         End Using
     End Sub
@@ -251,9 +256,9 @@ Public Class JobTests
             Assert.Equal({"SYMBOL", "PRICE", "QTY", "COST", "LAST", "PORTCHG", "P/L(LAST)", "%P/L(LAST)", "LOWER", "UPPER", ""}, arrHead)
             Dim arrRow() As String = arrLines(4).Split(vbTab).Select(Function(s) s.Trim()).ToArray()
             Assert.Equal({"PTT", "10.00", "100.00", "1,002.76", "34.50", "24.50", "2,437.72", "243.10", "", "", ""}, arrRow)
-            Dim strTotal As String = arrLines.First(Function(l) l.Contains("TOTAL"))
-            Assert.Contains("2,437.72", strTotal)
-            Assert.Contains("1,002.76", strTotal)
+            ' Each total sits under its column.
+            Dim arrTotal() As String = arrLines.First(Function(l) l.Contains("TOTAL")).Split(vbTab).Select(Function(s) s.Trim()).ToArray()
+            Assert.Equal({"TOTAL", "VAT=7.00", "CM=0.2578", "1,002.76", "", "", "2,437.72", "243.10", "", "", ""}, arrTotal)
             Assert.Contains("[Profile:Blank - LastMode]", h.Control.GetReport())
         End Using
     End Sub
