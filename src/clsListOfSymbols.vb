@@ -109,7 +109,7 @@ Public Class clsListOfSymbols
         Dim strSymbol As String
         Dim strSymbolList As String
         Dim strSringConcat As String
-        Dim i As Byte
+        Dim i As Integer
         Try
             strSymbol = ""
             strSymbolList = ""

@@ -70,6 +70,7 @@ Public Class RuleTests
         oList.Symbols.Add(New clsSymbol With {.Row = 2, .Symbol = "A", .Price = 1234.5, .Qty = 1000, .Lower = "10", .Upper = ""})
         oList.Symbols.Add(New clsSymbol With {.Row = 3})
         Assert.Equal("A;#2;A;1,234.50;1,000.00;0.00;0.00;10;|3;;0.00;0.00;0.00;0.00;;#7;0.25", oList.GetSymbolList())
+        Assert.Equal("##7;0.25", New clsListOfSymbols With {.VatRate = 7, .CostMargin = 0.25}.GetSymbolList())
     End Sub
 
     <Fact>
