@@ -75,7 +75,8 @@ Public Class frmDescription
     Dim WithEvents bgLoadPages As New System.ComponentModel.BackgroundWorker
     Private Sub bgLoadPages_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgLoadPages.DoWork
         Try
-            wbrDescription.Navigate(strPath)
+            ' The browser is used on its own UI thread.
+            wbrDescription.Invoke(New MethodInvoker(Sub() wbrDescription.Navigate(strPath)))
         Catch ex As Exception
 
         End Try

@@ -205,6 +205,7 @@ Partial Public Class wcPortfolioSet
                 ' 41.5 becomes 42.
                 arrMinWidthColumn(i) = Math.Round(sizeTxt.Width)
             Next
+            oFont.Dispose()
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth ", ex.Message)
         End Try

@@ -387,7 +387,7 @@ Partial Public Class wcPortfolioSet
         End If
     End Sub
     Public Sub RefreshBgtColor(ByVal Row As Byte, ByVal Col As Byte, ByVal Color As Color)
-        If oGridlist.ForeColorMatrix(Row, Col) <> Color Then
+        If oGridlist.BackColorMatrix(Row, Col) <> Color Then
             GetDC()
             oGridlist.BackColorMatrix(Row, Col) = Color
             oGridlist.DrawCell(Row, Col, gDC)
