@@ -197,8 +197,7 @@ Public Class Recorder
                 If Silent Then Continue Do
                 Dim bSoap12 As Boolean = strText.Contains("application/soap+xml")
                 Dim strEnvelope As String = If(bSoap12, "http://www.w3.org/2003/05/soap-envelope", "http://schemas.xmlsoap.org/soap/envelope/")
-                Dim strBody As String = "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""" & strEnvelope & """><soap:Body><ReturnValueResponse xmlns=""http://tempuri.org/""><ReturnValueResult>" & Result & "</ReturnValueResult></ReturnValueResponse></soap:Body></soap:Envelope>"
-                Dim arrBody() As Byte = Text.Encoding.UTF8.GetBytes(strBody)
+                Dim arrBody() As Byte = QuoteServer.Reply(strEnvelope, Result)
                 Dim strHead As String = "HTTP/1.1 200 OK" & vbCrLf & "Content-Type: " & If(bSoap12, "application/soap+xml", "text/xml") & "; charset=utf-8" & vbCrLf & "Content-Length: " & arrBody.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf
                 Dim arrHead() As Byte = Text.Encoding.ASCII.GetBytes(strHead)
                 oStream.Write(arrHead, 0, arrHead.Length)

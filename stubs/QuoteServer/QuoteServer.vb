@@ -84,22 +84,28 @@ Public Module QuoteServer
         Dim strEnvelope As String = oRequest.DocumentElement.NamespaceURI
         Dim oCall As XmlElement = CType(oRequest.GetElementsByTagName("ReturnValue", ServiceNamespace)(0), XmlElement)
         If oCall Is Nothing Then Throw New InvalidDataException("no ReturnValue call")
-        Dim strResult As String = Quote(Quotes, Field(oCall, "code"), Field(oCall, "symbol"))
+        Dim arrBody() As Byte = Reply(strEnvelope, Quote(Quotes, Field(oCall, "code"), Field(oCall, "symbol")))
+        Context.Response.ContentType = If(strEnvelope = Soap11, "text/xml; charset=utf-8", "application/soap+xml; charset=utf-8")
+        Context.Response.ContentLength64 = arrBody.Length
+        Context.Response.OutputStream.Write(arrBody, 0, arrBody.Length)
+    End Sub
 
+    ''' <summary>
+    ''' The ReturnValue response holding Result, in the SOAP envelope of namespace Envelope.
+    ''' </summary>
+    Public Function Reply(ByVal Envelope As String, ByVal Result As String) As Byte()
         Dim oBody As New MemoryStream
         Using oWriter As XmlWriter = XmlWriter.Create(oBody, New XmlWriterSettings With {.Encoding = New UTF8Encoding(False)})
-            oWriter.WriteStartElement("soap", "Envelope", strEnvelope)
-            oWriter.WriteStartElement("Body", strEnvelope)
+            oWriter.WriteStartElement("soap", "Envelope", Envelope)
+            oWriter.WriteStartElement("Body", Envelope)
             oWriter.WriteStartElement("ReturnValueResponse", ServiceNamespace)
-            oWriter.WriteElementString("ReturnValueResult", ServiceNamespace, strResult)
+            oWriter.WriteElementString("ReturnValueResult", ServiceNamespace, Result)
             oWriter.WriteEndElement()
             oWriter.WriteEndElement()
             oWriter.WriteEndElement()
         End Using
-        Context.Response.ContentType = If(strEnvelope = Soap11, "text/xml; charset=utf-8", "application/soap+xml; charset=utf-8")
-        Context.Response.ContentLength64 = oBody.Length
-        Context.Response.OutputStream.Write(oBody.ToArray(), 0, CInt(oBody.Length))
-    End Sub
+        Return oBody.ToArray()
+    End Function
 
     Private Function Field(ByVal oCall As XmlElement, ByVal Name As String) As String
         Dim oNode As XmlNode = oCall.Item(Name, ServiceNamespace)
