@@ -1,5 +1,3 @@
-Imports System.ComponentModel
-
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class wcPortfolioSet
     Inherits System.Windows.Forms.UserControl
@@ -374,27 +372,12 @@ Partial Public Class wcPortfolioSet
 
     Dim gDC As System.Drawing.Graphics
 
-
-    'Array Config to import
-
-
-    'For resizing column
-
-    'Set properties of Columns
     Private intCurRow As Integer
     Dim FlagKeyDown As Boolean
     Dim FlagMouseWheel As Boolean
 
     Private strSymbol As String
     Private oListOfSymbols As clsListOfSymbols
-
-    'Events
-
-    'StartGetWs: to control Form condition
-
-
-    'others
-
 
     Private strUrl As String
 

@@ -1,7 +1,3 @@
-Imports System.Runtime.InteropServices
-Imports System.Resources.ResourceManager
-Imports TorneRel.Libraries.StockGridView
-
 Partial Public Class wcPortfolioSet
     Inherits System.Windows.Forms.UserControl
 

@@ -1,13 +1,8 @@
 Imports TorneRel.Libraries.BroadcastMsg
 Imports TorneRel.Libraries.StockGridView
-Imports TorneRel.Libraries.WebService
 
 Partial Public Class wcPortfolioSet
     Inherits UserControl
-
-#Region "Variable"
-    ' Font Color
-#End Region
 
     Public Sub DataIn(ByVal Text As String)
         Try

@@ -1,6 +1,4 @@
 Imports TorneRel.Libraries.StockGridView
-Imports TorneRel.Libraries.WebService
-Imports TorneRel.Libraries.BroadcastMsg
 
 Partial Public Class wcPortfolioSet
     Inherits UserControl
@@ -353,7 +351,6 @@ Partial Public Class wcPortfolioSet
         End Try
     End Sub
     Private Sub DrawHeadTable()
-        '1. Calculate width for all column to set BorderStyle.RaisedOuter
         Try
             With oGridlist
                 .PictureBox = PictureBox1
@@ -451,9 +448,6 @@ Partial Public Class wcPortfolioSet
         End With
     End Sub
     Private Sub AddRows()
-
-        '--use DLL
-
         Try
             Dim intRow As Integer
             Dim dblIndex As Double

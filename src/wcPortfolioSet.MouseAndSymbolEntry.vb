@@ -1,7 +1,3 @@
-Imports TorneRel.Libraries.BroadcastMsg
-Imports TorneRel.Libraries.WebService.wsRef
-Imports TorneRel.Libraries.StockGridView.modStockControl
-Imports TorneRel.Libraries.StockGridView
 Partial Public Class wcPortfolioSet
     Inherits System.Windows.Forms.UserControl
 

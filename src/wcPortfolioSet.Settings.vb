@@ -1,6 +1,3 @@
-Imports TorneRel.Libraries.StockGridView
-Imports TorneRel.Libraries.WebService
-
 Partial Public Class wcPortfolioSet
     Inherits System.Windows.Forms.UserControl
 

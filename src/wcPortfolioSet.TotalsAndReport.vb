@@ -1,15 +1,4 @@
-Option Strict Off
-Option Explicit On
-Imports System.Security.Cryptography
-Imports System.ComponentModel
 Imports TorneRel.Libraries.StockGridView
-Imports TorneRel.Libraries.WebService
-
-Imports TorneRel.Libraries.BroadcastMsg
-Imports System.Windows.Forms
-Imports System.Drawing.Image
-
-Imports System.Windows.Forms.Control
 
 Partial Public Class wcPortfolioSet
     Inherits UserControl
