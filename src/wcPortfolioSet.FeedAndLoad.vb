@@ -16,7 +16,7 @@ Partial Public Class wcPortfolioSet
                 Dim sSymbol As String
                 Dim dblLast As Double
                 Dim dblOldLast As Double
-                Dim dblTotQty As Double
+                Dim dblTotal As Double
                 Dim dblRow As Double
                 Dim i As Double
                 Dim oSymbol As clsSymbol
@@ -117,24 +117,24 @@ Partial Public Class wcPortfolioSet
                 Select Case eColumnType
                     Case ColType.Last
                         oListOfSymbols.CalToTalPLLast()
-                        dblTotQty = CDbl(oListOfSymbols.TotalPLLast)
-                        tstxtTotalPL.Text = Format(dblTotQty, "#,##0.00")
+                        dblTotal = CDbl(oListOfSymbols.TotalPLLast)
+                        tstxtTotalPL.Text = Format(dblTotal, "#,##0.00")
                         oListOfSymbols.CalToTalperPLLast()
-                        dblTotQty = CDbl(oListOfSymbols.TotaPerPLLast)
-                        tstxtTotalPPL.Text = Format(dblTotQty, "#,##0.00")
+                        dblTotal = CDbl(oListOfSymbols.TotaPerPLLast)
+                        tstxtTotalPPL.Text = Format(dblTotal, "#,##0.00")
                         oListOfSymbols.CalTotalCost()
-                        dblTotQty = CDbl(oListOfSymbols.TotalCost)
-                        tstxtTotalCost.Text = Format(dblTotQty, "#,##0.00")
+                        dblTotal = CDbl(oListOfSymbols.TotalCost)
+                        tstxtTotalCost.Text = Format(dblTotal, "#,##0.00")
                     Case ColType.Sell
                         oListOfSymbols.CalToTalPLSell()
-                        dblTotQty = CDbl(oListOfSymbols.TotalPLSell)
-                        tstxtTotalPL.Text = Format(dblTotQty, "#,##0.00")
+                        dblTotal = CDbl(oListOfSymbols.TotalPLSell)
+                        tstxtTotalPL.Text = Format(dblTotal, "#,##0.00")
                         oListOfSymbols.CalToTalperPLSell()
-                        dblTotQty = CDbl(oListOfSymbols.TotalPerPLSell)
-                        tstxtTotalPPL.Text = Format(dblTotQty, "#,##0.00")
+                        dblTotal = CDbl(oListOfSymbols.TotalPerPLSell)
+                        tstxtTotalPPL.Text = Format(dblTotal, "#,##0.00")
                         oListOfSymbols.CalTotalCost()
-                        dblTotQty = CDbl(oListOfSymbols.TotalCost)
-                        tstxtTotalCost.Text = Format(dblTotQty, "#,##0.00")
+                        dblTotal = CDbl(oListOfSymbols.TotalCost)
+                        tstxtTotalCost.Text = Format(dblTotal, "#,##0.00")
                 End Select
             End If
         Catch ex As Exception
@@ -149,37 +149,37 @@ Partial Public Class wcPortfolioSet
     ''' </summary>
     Private Sub RunSymbolList(ByVal txt As String)
         Try
-            Dim tempstr() As String
-            Dim strTemp() As String
-            Dim strArrr() As String
+            Dim arrFields() As String
+            Dim arrParts() As String
+            Dim arrRecords() As String
             Dim sSymbol As String
             Dim i As Byte
             Dim oSymbol As clsSymbol
             If FlagGetWs = False Then Exit Sub
-            strTemp = Split(txt, "#")
-            sSymbol = strTemp(0)
-            strArrr = Split(strTemp(1), "|")
+            arrParts = Split(txt, "#")
+            sSymbol = arrParts(0)
+            arrRecords = Split(arrParts(1), "|")
             ' The loop variable is a Byte, so an empty Symbols list makes CByte(-1) throw
             ' OverflowException, and more than 256 entries cannot be walked.
             For i = 0 To CByte(oListOfSymbols.Symbols.Count() - 1)
                 oSymbol = oListOfSymbols.Symbols(i)
                 With oSymbol
-                    tempstr = Split(strArrr(i), ";")
-                    .Row = tempstr(0)
-                    .Symbol = tempstr(1)
-                    .Price = ChkVal(tempstr(2))
-                    .Qty = ChkVal(tempstr(3))
-                    .SellPrice = ChkVal(tempstr(4))
-                    .SellQty = ChkVal(tempstr(5))
-                    .Lower = tempstr(6)
-                    If tempstr(6) <> "" Then
+                    arrFields = Split(arrRecords(i), ";")
+                    .Row = arrFields(0)
+                    .Symbol = arrFields(1)
+                    .Price = ChkVal(arrFields(2))
+                    .Qty = ChkVal(arrFields(3))
+                    .SellPrice = ChkVal(arrFields(4))
+                    .SellQty = ChkVal(arrFields(5))
+                    .Lower = arrFields(6)
+                    If arrFields(6) <> "" Then
                         ' Grid data rows start at 2, so Row - 2 is the zero-based item index. A
                         ' Row below 2 makes CByte throw. Alerts are raised only for limits that
                         ' are not empty.
                         RaiseEvent AlertSetting(CByte(.Row - 2), .Row, .Symbol, .Price, "<=", .Lower, "Port: ")
                     End If
-                    .Upper = tempstr(7)
-                    If tempstr(7) <> "" Then
+                    .Upper = arrFields(7)
+                    If arrFields(7) <> "" Then
                         RaiseEvent AlertSetting(CByte(.Row - 2), .Row, .Symbol, .Price, ">=", .Upper, "Port: ")
                     End If
                 End With
@@ -222,13 +222,13 @@ Partial Public Class wcPortfolioSet
     End Function
     Private Sub SetNewFormat()
         Try
-            Dim strText() As String
-            Dim tmpstr() As String
-            Dim pSymbolList As String
-            Dim ColCount As Double
+            Dim arrSymbols() As String
+            Dim arrParts() As String
+            Dim strSymbols As String
+            Dim dblRowCount As Double
             Dim iCounter As Byte
             Dim j As Integer
-            Dim strHead() As String
+            Dim arrRates() As String
             FlagGetWs = False
             If strSymbolList <> "" Then
                 ' Grid errors here are swallowed so the rebuild still goes on.
@@ -240,25 +240,25 @@ Partial Public Class wcPortfolioSet
 
                 End Try
 
-                tmpstr = Nothing
+                arrParts = Nothing
                 ' strSymbolList is split on "#": part 0 holds the ";"-separated symbols, whose
                 ' count sets the row count, and part 2 holds "vat;costMargin". Fewer than three
                 ' parts makes indexing throw.
-                tmpstr = Split(strSymbolList, "#")
-                pSymbolList = tmpstr(0)
-                strText = Split(pSymbolList, ";")
-                ColCount = strText.Length
+                arrParts = Split(strSymbolList, "#")
+                strSymbols = arrParts(0)
+                arrSymbols = Split(strSymbols, ";")
+                dblRowCount = arrSymbols.Length
                 oListOfSymbols.Symbols = Nothing
                 oListOfSymbols = New clsListOfSymbols
-                Rows = ColCount
+                Rows = dblRowCount
                 oGridlist.RemoveAllItem()
                 SetFormatHeadTable()
-                For iCounter = 1 To CInt(ColCount)
+                For iCounter = 1 To CInt(dblRowCount)
                     oGridlist.AddItem("")
                 Next iCounter
-                strHead = Split(tmpstr(2), ";")
-                Vat = strHead(0)
-                CostMargin = strHead(1)
+                arrRates = Split(arrParts(2), ";")
+                Vat = arrRates(0)
+                CostMargin = arrRates(1)
             End If
             ' Row 1 is the header, so formatting starts at row 2. Column 1 (symbol) is
             ' left-aligned, and column 3 (quantity) shows no decimals.
@@ -350,18 +350,18 @@ Partial Public Class wcPortfolioSet
             ' numbered from row 2.
             Rows = m_Rows
             Dim i As Integer
-            Dim NoRow As Integer
+            Dim intRow As Integer
 
-            NoRow = 2
+            intRow = 2
             For i = 0 To oListOfSymbols.Symbols.Count() - 1
-                Dim itemTemp As New clsSymbol
-                itemTemp.Row = NoRow
-                oListOfSymbols.Symbols(i) = itemTemp
-                NoRow = NoRow + 1
+                Dim oSymbol As New clsSymbol
+                oSymbol.Row = intRow
+                oListOfSymbols.Symbols(i) = oSymbol
+                intRow = intRow + 1
                 ' ItemChange is raised for each index with empty values, so listeners can drop
                 ' their stored entry for that index.
-                RaiseEvent ItemChange(0, i, itemTemp.Symbol, itemTemp.Price, itemTemp.Qty, itemTemp.SellPrice, _
-                                      itemTemp.SellQty, itemTemp.Lower, itemTemp.Upper, dblVat, dblCM)
+                RaiseEvent ItemChange(0, i, oSymbol.Symbol, oSymbol.Price, oSymbol.Qty, oSymbol.SellPrice, _
+                                      oSymbol.SellQty, oSymbol.Lower, oSymbol.Upper, dblVat, dblCM)
             Next
             If bLoaded Then
                 PictureBox1.Refresh()

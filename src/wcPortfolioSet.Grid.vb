@@ -101,7 +101,7 @@ Partial Public Class wcPortfolioSet
                     Dim colSell As TorneRel.Libraries.StockGridView.clsColumn
                     Dim strSellPrice As String
                     Dim dblSellPL As Double
-                    Dim dblSelPerPL As Double
+                    Dim dblSellPerPL As Double
                     Dim dblTotalPL As Double
                     Dim dblTotalPerPL As Double
                     '-------Last-----------
@@ -138,15 +138,15 @@ Partial Public Class wcPortfolioSet
                                 End If
 
                                 dblSellPL = CDbl(oSymbol.SellPL)
-                                dblSelPerPL = CDbl(oSymbol.SellPerPL)
+                                dblSellPerPL = CDbl(oSymbol.SellPerPL)
 
                                 oColor = GetCompareColor(0, dblSellPL)
 
                                 oGridlist.ForeColorMatrix(oSymbol.Row, 8) = oColor
                                 oGridlist.TextMatrix(oSymbol.Row, 8) = dblSellPL
-                                oColor = GetCompareColor(0, dblSelPerPL)
+                                oColor = GetCompareColor(0, dblSellPerPL)
                                 oGridlist.ForeColorMatrix(oSymbol.Row, 9) = oColor
-                                oGridlist.TextMatrix(oSymbol.Row, 9) = Format(CDbl(dblSelPerPL), "#,##0.00")
+                                oGridlist.TextMatrix(oSymbol.Row, 9) = Format(CDbl(dblSellPerPL), "#,##0.00")
                             End If
 
                             byLine = CByte(byLine + 1)

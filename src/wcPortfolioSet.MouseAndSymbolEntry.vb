@@ -269,8 +269,7 @@ Partial Public Class wcPortfolioSet
 
             If Col = 9 AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, 1) <> "" AndAlso eColumnType = ColType.Sell Then
                 PerProfitLossTextBox.Clear()
-                Dim D1 As Integer
-                Dim StrGridText As String = 0
+                Dim StrGridText As String
                 StrGridText = oGridlist.TextMatrix(intCurRow, 9)
                 ' An empty or non-numeric cell is shown as 0.00. Otherwise any "%" is dropped and
                 ' the value is reformatted, for example "1234.5" becomes "1,234.50".
@@ -280,9 +279,8 @@ Partial Public Class wcPortfolioSet
                     StrGridText = "0.00"
                 End If
                 StrGridText = Format(CDbl(Trim(StrGridText.Replace("%", ""))), "#,##0.00")
-                D1 = Len(StrGridText)
                 PerProfitLossTextBox.Text = StrGridText
-                PerProfitLossTextBox.SelectionLength = D1
+                PerProfitLossTextBox.SelectionLength = Len(StrGridText)
                 X1 = oGridlist.GetCellLeft(intCurRow, Col)
                 Y1 = oGridlist.GetCellTop(intCurRow, Col)
                 PerProfitLossTextBox.Left = X1
@@ -428,7 +426,7 @@ Partial Public Class wcPortfolioSet
     Private Sub ws_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles WebService.ReturnValueCompleted
         Try
             Dim CompareColor As Color, Last As Double, Chg As Double, Ceiling As Double, Floor As Double
-            Dim oSymbols As clsSymbol, PrevClose As Double, TotalCost As Double, TotalPerPLLast As Double
+            Dim oSymbol As clsSymbol, PrevClose As Double, TotalCost As Double, TotalPerPLLast As Double
             Dim TotalPLLast As Double, TotalPerPLSell As Double, TotalPLSell As Double
             Try
                 ' An empty reply leaves the row untouched, but the Finally block still runs: flags
@@ -448,7 +446,7 @@ Partial Public Class wcPortfolioSet
                     Next
                 End If
 
-                oSymbols = New clsSymbol
+                oSymbol = New clsSymbol
                 Dim arrReturnValue() As String, intRowIndex As Double
                 ' Grid rows 0 and 1 are not data rows, so grid row 2 maps to Symbols(0), row 3 to
                 ' Symbols(1), and so on.
@@ -466,37 +464,37 @@ Partial Public Class wcPortfolioSet
                 ' and Prev and Ipo are not set here.
                 Try
                     PrevClose = ChkVal(arrReturnValue(5))
-                    oSymbols.Prev = PrevClose
-                    oSymbols.Ipo = ChkVal(arrReturnValue(4))
+                    oSymbol.Prev = PrevClose
+                    oSymbol.Ipo = ChkVal(arrReturnValue(4))
                 Catch ex As Exception
 
                 End Try
                 ' The symbol comes from strSymbol, not from the reply.
-                oSymbols.Symbol = strSymbol
-                oSymbols.Last = Last
-                oSymbols.Change = Chg
-                oSymbols.Ceiling = Ceiling
-                oSymbols.Floor = Floor
-                oSymbols.PortChg = 0
-                oSymbols.Row = intCurRow
-                oListOfSymbols.Symbols(intRowIndex) = oSymbols
+                oSymbol.Symbol = strSymbol
+                oSymbol.Last = Last
+                oSymbol.Change = Chg
+                oSymbol.Ceiling = Ceiling
+                oSymbol.Floor = Floor
+                oSymbol.PortChg = 0
+                oSymbol.Row = intCurRow
+                oListOfSymbols.Symbols(intRowIndex) = oSymbol
 
                 RefreshFontColor(CByte(intCurRow), 7, oNoChgColor)
                 ' Colour priority: a zero last price, or no previous close and no IPO price, gives
                 ' the no-change colour. Otherwise ceiling beats floor, and only then does the sign
                 ' of the change decide.
-                If oSymbols.Last = 0 Then
+                If oSymbol.Last = 0 Then
                     CompareColor = oNoChgColor
                 Else
-                    If oSymbols.Prev = 0 AndAlso oSymbols.Ipo = 0 Then
+                    If oSymbol.Prev = 0 AndAlso oSymbol.Ipo = 0 Then
                         CompareColor = oNoChgColor
                     Else
-                        If oSymbols.Last = oSymbols.Ceiling Then
+                        If oSymbol.Last = oSymbol.Ceiling Then
                             CompareColor = CeilingColor
-                        ElseIf oSymbols.Last = oSymbols.Floor Then
+                        ElseIf oSymbol.Last = oSymbol.Floor Then
                             CompareColor = oFloorColor
                         Else
-                            CompareColor = GetCompareColor(0, oSymbols.Change)
+                            CompareColor = GetCompareColor(0, oSymbol.Change)
                         End If
                     End If
                 End If
@@ -553,25 +551,25 @@ Partial Public Class wcPortfolioSet
                 ' the sell price, depending on eColumnType.
                 Select Case eColumnType
                     Case ColType.Last
-                        CompareColor = GetCompareColor(0, CDbl(oSymbols.ProfitLoss))
-                        RefreshFontColor(CByte(oSymbols.Row), 8, CompareColor)
-                        RefreshTextMatrix(CByte(oSymbols.Row), 8, CStr(oSymbols.ProfitLoss))
+                        CompareColor = GetCompareColor(0, CDbl(oSymbol.ProfitLoss))
+                        RefreshFontColor(CByte(oSymbol.Row), 8, CompareColor)
+                        RefreshTextMatrix(CByte(oSymbol.Row), 8, CStr(oSymbol.ProfitLoss))
 
-                        CompareColor = GetCompareColor(0, CDbl(oSymbols.ProfitLossPercent))
-                        RefreshFontColor(CByte(oSymbols.Row), 9, CompareColor)
-                        RefreshTextMatrix(CByte(oSymbols.Row), 9, Format(CDbl(oSymbols.ProfitLossPercent), "#,##0.00"))
+                        CompareColor = GetCompareColor(0, CDbl(oSymbol.ProfitLossPercent))
+                        RefreshFontColor(CByte(oSymbol.Row), 9, CompareColor)
+                        RefreshTextMatrix(CByte(oSymbol.Row), 9, Format(CDbl(oSymbol.ProfitLossPercent), "#,##0.00"))
 
                         tstxtTotalPL.Text = Format(TotalPLLast, "#,##0.00")
                         tstxtTotalPPL.Text = Format(TotalPerPLLast, "#,##0.00")
 
                     Case ColType.Sell
-                        CompareColor = GetCompareColor(0, CDbl(oSymbols.SellPL))
-                        RefreshFontColor(CByte(oSymbols.Row), 8, CompareColor)
-                        RefreshTextMatrix(CByte(oSymbols.Row), 8, CStr(oSymbols.SellPL))
+                        CompareColor = GetCompareColor(0, CDbl(oSymbol.SellPL))
+                        RefreshFontColor(CByte(oSymbol.Row), 8, CompareColor)
+                        RefreshTextMatrix(CByte(oSymbol.Row), 8, CStr(oSymbol.SellPL))
 
-                        CompareColor = GetCompareColor(0, CDbl(oSymbols.SellPerPL))
-                        RefreshFontColor(CByte(oSymbols.Row), 9, CompareColor)
-                        RefreshTextMatrix(CByte(oSymbols.Row), 9, Format(CDbl(oSymbols.SellPerPL), "#,##0.00"))
+                        CompareColor = GetCompareColor(0, CDbl(oSymbol.SellPerPL))
+                        RefreshFontColor(CByte(oSymbol.Row), 9, CompareColor)
+                        RefreshTextMatrix(CByte(oSymbol.Row), 9, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
 
                         tstxtTotalPL.Text = Format(TotalPLSell, "#,##0.00")
                         tstxtTotalPPL.Text = Format(TotalPerPLSell, "#,##0.00")
@@ -582,7 +580,7 @@ Partial Public Class wcPortfolioSet
                 tstxtTotalCost.Text = Format(TotalCost, "#,##0.00")
 
                 ' The index is sent as text and uses the same row-2 offset as Symbols.
-                RaiseEvent ItemChange(0, CStr(intCurRow - 2), oSymbols.Symbol, CStr(oSymbols.Price), CStr(oSymbols.Qty), CStr(oSymbols.SellPrice), CStr(oSymbols.SellQty), oSymbols.Lower, oSymbols.Upper, CStr(Vat), CStr(CostMargin))
+                RaiseEvent ItemChange(0, CStr(intCurRow - 2), oSymbol.Symbol, CStr(oSymbol.Price), CStr(oSymbol.Qty), CStr(oSymbol.SellPrice), CStr(oSymbol.SellQty), oSymbol.Lower, oSymbol.Upper, CStr(Vat), CStr(CostMargin))
 
             Catch ex As Exception
                 RaiseEvent SendErrorMsg("Sub ws_ReturnValueCompleted ", ex.Message)

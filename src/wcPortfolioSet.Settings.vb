@@ -290,10 +290,6 @@ Partial Public Class wcPortfolioSet
     ''' </summary>
     Private Sub SetFontColor()
         Dim oColor As Color
-        Dim dblTotalPLLast As Double
-        Dim dblTotalPerPLLast As Double
-        Dim dblTotalPLSell As Double
-        Dim dblTotalPerPLSell As Double
         Try
             ' The loop assumes Symbols holds at least m_Rows entries, which Rows provides only
             ' when it fills an empty list.
@@ -303,8 +299,8 @@ Partial Public Class wcPortfolioSet
                     Dim intRow As Byte = objInfo.Row
                     Select Case eColumnType
                         Case ColType.Last
-                            Dim dblPerPL As Double = objInfo.PortChg
-                            oColor = GetCompareColor(0, dblPerPL)
+                            Dim dblPortChg As Double = objInfo.PortChg
+                            oColor = GetCompareColor(0, dblPortChg)
                             RefreshFontColor(intRow, 7, oColor)
                             ' The order of these checks matters: missing price data wins over
                             ' ceiling and floor, and ceiling and floor win over the direction of
@@ -324,31 +320,23 @@ Partial Public Class wcPortfolioSet
                             Dim dblPL As Double = objInfo.ProfitLoss
                             oColor = GetCompareColor(0, dblPL)
                             RefreshFontColor(intRow, 8, oColor)
-                            Dim dblPerPL1 As Double = objInfo.ProfitLossPercent
-                            oColor = GetCompareColor(0, dblPerPL1)
+                            Dim dblPerPL As Double = objInfo.ProfitLossPercent
+                            oColor = GetCompareColor(0, dblPerPL)
                             RefreshFontColor(intRow, 9, oColor)
 
                             oListOfSymbols.CalToTalPLLast()
-                            dblTotalPLLast = oListOfSymbols.TotalPLLast
-
                             oListOfSymbols.CalToTalperPLLast()
-                            dblTotalPerPLLast = oListOfSymbols.TotaPerPLLast
                         Case ColType.Sell
                             RefreshFontColor(objInfo.Row, 7, GetCompareColor(0, objInfo.SellChg))
                             Dim dblSellPL As Double = objInfo.SellPL
                             oColor = GetCompareColor(0, dblSellPL)
                             RefreshFontColor(intRow, 8, oColor)
-                            Dim dblPerPL1 As Double = objInfo.SellPerPL
-                            oColor = GetCompareColor(0, dblPerPL1)
+                            Dim dblPerPL As Double = objInfo.SellPerPL
+                            oColor = GetCompareColor(0, dblPerPL)
                             RefreshFontColor(intRow, 9, oColor)
 
                             oListOfSymbols.CalToTalPLSell()
-                            dblTotalPLSell = oListOfSymbols.TotalPLSell
-                            oColor = GetCompareColor(0, dblTotalPLSell)
-
                             oListOfSymbols.CalToTalperPLSell()
-                            dblTotalPerPLSell = oListOfSymbols.TotalPerPLSell
-                            oColor = GetCompareColor(0, dblTotalPerPLSell)
                     End Select
                 End If
             Next
@@ -569,12 +557,12 @@ Partial Public Class wcPortfolioSet
             ElseIf IsNumeric(tbQty.Text) Then
                 ' Only the part after the first point is checked, so "12." and "12.00" are
                 ' accepted as 12 and "12.5" is rejected.
-                Dim tmp As String = Split(tbQty.Text, ".")(1)
+                Dim strFraction As String = Split(tbQty.Text, ".")(1)
                 ' An empty fraction such as in "12." counts as zero.
-                If tmp = "" Then tmp = 0
+                If strFraction = "" Then strFraction = 0
 
-                If IsNumeric(tmp) Then
-                    If CDbl(tmp) = 0 Then
+                If IsNumeric(strFraction) Then
+                    If CDbl(strFraction) = 0 Then
                         pvtIsNumber = True
                         If CDbl(tbQty.Text) >= 0 Then
                             oSymbol.Qty = CInt(tbQty.Text)
@@ -601,40 +589,40 @@ Partial Public Class wcPortfolioSet
     ''' totals, the host and the grid.
     ''' </summary>
     Private Sub CalCulateNewPrice(ByVal newPerPL As Double, ByVal index As Byte)
-        Dim pvtPL As Double
-        Dim oSymbols As clsSymbol
+        Dim dblNewPrice As Double
+        Dim oSymbol As clsSymbol
         Dim pvtColor As Color
         Try
 
 
-            oSymbols = oListOfSymbols.Symbols(index)
+            oSymbol = oListOfSymbols.Symbols(index)
             ' SellPerPL is set before the price is derived, so the new sell price follows the
             ' target percentage.
-            oSymbols.SellPerPL = newPerPL
-            pvtPL = oListOfSymbols.Symbols(index).CalCulateNewPrice(dblCM, dblVat)
-            oSymbols.SellPrice = pvtPL
+            oSymbol.SellPerPL = newPerPL
+            dblNewPrice = oListOfSymbols.Symbols(index).CalCulateNewPrice(dblCM, dblVat)
+            oSymbol.SellPrice = dblNewPrice
             ' SellChg is the sell price minus the bought price, so 105 against 100 gives 5.
-            oSymbols.SellChg = oSymbols.SellPrice - oSymbols.Price
-            oListOfSymbols.Symbols(index) = oSymbols
-            CalCulateTotalSell(oSymbols.SellQty, oSymbols.SellPrice)
+            oSymbol.SellChg = oSymbol.SellPrice - oSymbol.Price
+            oListOfSymbols.Symbols(index) = oSymbol
+            CalCulateTotalSell(oSymbol.SellQty, oSymbol.SellPrice)
             ' The list index sent with the event is the grid row minus 2, so grid row 5 is
             ' reported as index 3.
-            RaiseEvent ItemChange(0, oSymbols.Row - 2, oSymbols.Symbol, oSymbols.Price, oSymbols.Qty, oSymbols.SellPrice, oSymbols.SellQty, oSymbols.Lower, oSymbols.Upper, Vat, CostMargin)
+            RaiseEvent ItemChange(0, oSymbol.Row - 2, oSymbol.Symbol, oSymbol.Price, oSymbol.Qty, oSymbol.SellPrice, oSymbol.SellQty, oSymbol.Lower, oSymbol.Upper, Vat, CostMargin)
             ' Assigning the formatted text back to the Double keeps only two decimals, so 1234.567
             ' becomes 1234.57 before it is shown.
-            pvtPL = pvtPL.ToString("#,##0.00")
+            dblNewPrice = dblNewPrice.ToString("#,##0.00")
 
-            RefreshFontColor(oSymbols.Row, 6, oNormalColor)
-            RefreshTextMatrix(oSymbols.Row, 6, pvtPL)
+            RefreshFontColor(oSymbol.Row, 6, oNormalColor)
+            RefreshTextMatrix(oSymbol.Row, 6, dblNewPrice)
 
             If eColumnType = ColType.Sell Then
-                RefreshFontColor(oSymbols.Row, 7, GetCompareColor(0, oSymbols.SellChg))
-                RefreshTextMatrix(oSymbols.Row, 7, Format(CDbl(oSymbols.SellChg), "#,##0.00"))
+                RefreshFontColor(oSymbol.Row, 7, GetCompareColor(0, oSymbol.SellChg))
+                RefreshTextMatrix(oSymbol.Row, 7, Format(CDbl(oSymbol.SellChg), "#,##0.00"))
             End If
 
-            pvtColor = GetCompareColor(0, oSymbols.SellPerPL)
-            RefreshFontColor(oSymbols.Row, 9, pvtColor)
-            RefreshTextMatrix(oSymbols.Row, 9, Format(CDbl(oSymbols.SellPerPL), "#,##0.00"))
+            pvtColor = GetCompareColor(0, oSymbol.SellPerPL)
+            RefreshFontColor(oSymbol.Row, 9, pvtColor)
+            RefreshTextMatrix(oSymbol.Row, 9, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub CalCulateNewPrice ", ex.Message)
@@ -643,22 +631,22 @@ Partial Public Class wcPortfolioSet
 
     Private Sub ShowTextBox(ByRef TextBox As TextBox, ByVal Row As Double, ByVal Col As Double)
         Try
-            Dim strTmp As String
+            Dim strCell As String
             Dim x, y As Double
             ' The editor opens only after FlagGetWs is set.
             If FlagGetWs Then
                 TextBox.Clear()
 
-                strTmp = oGridlist.TextMatrix(Row, Col)
+                strCell = oGridlist.TextMatrix(Row, Col)
 
                 ' A zero or empty cell opens an empty box, so the user types a fresh value instead
                 ' of editing "0".
-                If ChkVal(strTmp) = 0 Then
+                If ChkVal(strCell) = 0 Then
                     TextBox.Text = ""
                 Else
-                    TextBox.Text = strTmp
+                    TextBox.Text = strCell
                 End If
-                TextBox.SelectionLength = Len(strTmp)
+                TextBox.SelectionLength = Len(strCell)
 
                 ' The box is placed over the cell and given the column width, so it covers the
                 ' cell being edited.

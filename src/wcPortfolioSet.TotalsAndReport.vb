@@ -5,44 +5,40 @@ Partial Public Class wcPortfolioSet
 
 #Region "CalTotal - Sell"
 
-    Private Sub CalCulateTotalSell(ByVal txtSellQty As Decimal, ByVal txtSellPrice As Decimal)
+    Private Sub CalCulateTotalSell(ByVal SellQty As Decimal, ByVal SellPrice As Decimal)
         Try
-            Dim oListOfSymbols_temp As clsSymbol
+            Dim oSymbol As clsSymbol
             ' Grid rows sit two above list indexes: grid row 2 is Symbols(0).
-            Dim X As Double = intCurRow - 2
+            Dim intIndex As Double = intCurRow - 2
 
-            oListOfSymbols_temp = oListOfSymbols.Symbols(X)
+            oSymbol = oListOfSymbols.Symbols(intIndex)
 
-            Dim txtPrice, txtQty As Decimal
             Dim PLSell, PerPLSell As Decimal
 
-            txtPrice = ChkVal(txtSellPrice)
-            txtQty = ChkVal(txtSellQty)
-
-            oListOfSymbols.Symbols(X) = oListOfSymbols_temp
+            oListOfSymbols.Symbols(intIndex) = oSymbol
 
             ' Must run before SellPL and SellPerPL are read below and before the totals are
             ' recalculated.
-            oListOfSymbols.Symbols(X).CalCulateSell(dblCM, dblVat)
+            oListOfSymbols.Symbols(intIndex).CalCulateSell(dblCM, dblVat)
 
-            RaiseEvent ItemChange(0, oListOfSymbols_temp.Row - 2, _
-                                    oListOfSymbols_temp.Symbol, _
-                                    oListOfSymbols_temp.Price, _
-                                    oListOfSymbols_temp.Qty, _
-                                    oListOfSymbols_temp.SellPrice, _
-                                    oListOfSymbols_temp.SellQty, _
-                                    oListOfSymbols_temp.Lower, _
-                                    oListOfSymbols_temp.Upper, Vat, CostMargin)
+            RaiseEvent ItemChange(0, oSymbol.Row - 2, _
+                                    oSymbol.Symbol, _
+                                    oSymbol.Price, _
+                                    oSymbol.Qty, _
+                                    oSymbol.SellPrice, _
+                                    oSymbol.SellQty, _
+                                    oSymbol.Lower, _
+                                    oSymbol.Upper, Vat, CostMargin)
 
-            Dim bColor As Color = GetCompareColor(0, oListOfSymbols_temp.SellPL)
+            Dim oColor As Color = GetCompareColor(0, oSymbol.SellPL)
 
-            RefreshFontColor(oListOfSymbols_temp.Row, 8, bColor)
-            RefreshTextMatrix(oListOfSymbols_temp.Row, 8, oListOfSymbols_temp.SellPL)
+            RefreshFontColor(oSymbol.Row, 8, oColor)
+            RefreshTextMatrix(oSymbol.Row, 8, oSymbol.SellPL)
 
-            bColor = GetCompareColor(0, oListOfSymbols_temp.SellPerPL)
+            oColor = GetCompareColor(0, oSymbol.SellPerPL)
 
-            RefreshFontColor(oListOfSymbols_temp.Row, 9, bColor)
-            RefreshTextMatrix(oListOfSymbols_temp.Row, 9, Format(CDbl(oListOfSymbols_temp.SellPerPL), "#,##0.00"))
+            RefreshFontColor(oSymbol.Row, 9, oColor)
+            RefreshTextMatrix(oSymbol.Row, 9, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
 
             ' Each Cal call must come before reading its total, or the total misses the row just
             ' changed.
@@ -72,7 +68,7 @@ Partial Public Class wcPortfolioSet
     ''' </summary>
     Private Function PackString(ByVal strOriginal As String, ByVal AddedVal As String) As String
         Try
-            Dim MaxLenght As Double = 12
+            Dim MaxLength As Double = 12
             Dim OldLen As Double
             Dim strPack As String
 
@@ -96,8 +92,8 @@ Partial Public Class wcPortfolioSet
 
 
 
-            For k As Double = 1 To MaxLenght - OldLen
-                If k = MaxLenght + 1 And OldLen < MaxLenght Then
+            For k As Double = 1 To MaxLength - OldLen
+                If k = MaxLength + 1 And OldLen < MaxLength Then
                     Exit For
                 Else
                     resultstr = AddedVal & resultstr
@@ -196,48 +192,48 @@ Partial Public Class wcPortfolioSet
             Dim strUpper As String = ""
             Dim strSellPrice As String = ""
             Dim strSellChg As String = ""
-            Dim Value As String = ""
+            Dim strLower As String = ""
 
             For Row As Integer = 0 To oListOfSymbols.Symbols.Count - 1
-                Dim temp As clsSymbol
-                temp = oListOfSymbols.Symbols(Row)
+                Dim oSymbol As clsSymbol
+                oSymbol = oListOfSymbols.Symbols(Row)
 
                 ' Rows with no symbol still get a blank line, keeping one report line per list
                 ' entry.
-                If temp.Symbol <> "" Then
+                If oSymbol.Symbol <> "" Then
 
-                    strSymbol = PackString(temp.Symbol, PackText)
+                    strSymbol = PackString(oSymbol.Symbol, PackText)
                     strData = strData & strSymbol & vbTab
 
-                    strPrice = CDbl(temp.Price).ToString("#,##0.00")
+                    strPrice = CDbl(oSymbol.Price).ToString("#,##0.00")
                     strPrice = PackString(strPrice, PackText)
                     strData = strData & strPrice & vbTab
 
-                    strQty = CDbl(temp.Qty).ToString("#,##0.00")
+                    strQty = CDbl(oSymbol.Qty).ToString("#,##0.00")
                     strQty = PackString(strQty, PackText)
                     strData = strData & strQty & vbTab
 
-                    strCost = CDbl(temp.Cost).ToString("#,##0.00")
+                    strCost = CDbl(oSymbol.Cost).ToString("#,##0.00")
                     strCost = PackString(strCost, PackText)
                     strData = strData & strCost & vbTab
 
                     If Me.ColumnType = ColType.Last Then
 
-                        strLast = CDbl(temp.Last).ToString("#,##0.00")
+                        strLast = CDbl(oSymbol.Last).ToString("#,##0.00")
                         strLast = PackString(strLast, PackText)
                         strData = strData & strLast & vbTab
 
-                        strPortChg = CDbl(temp.PortChg).ToString("#,##0.00")
+                        strPortChg = CDbl(oSymbol.PortChg).ToString("#,##0.00")
                         strPortChg = PackString(strPortChg, PackText)
                         strData = strData & strPortChg & vbTab
 
                     ElseIf Me.ColumnType = ColType.Sell Then
 
-                        strSellPrice = CDbl(temp.SellPrice).ToString("#,##0.00")
+                        strSellPrice = CDbl(oSymbol.SellPrice).ToString("#,##0.00")
                         strSellPrice = PackString(strSellPrice, PackText)
                         strData = strData & strSellPrice & vbTab
 
-                        strSellChg = CDbl(temp.SellChg).ToString("#,##0.00")
+                        strSellChg = CDbl(oSymbol.SellChg).ToString("#,##0.00")
                         strSellChg = PackString(strSellChg, PackText)
                         strData = strData & strSellChg & vbTab
 
@@ -246,21 +242,21 @@ Partial Public Class wcPortfolioSet
 
                     If Me.ColumnType = ColType.Last Then
 
-                        strPL = CDbl(temp.ProfitLoss).ToString("#,##0.00")
+                        strPL = CDbl(oSymbol.ProfitLoss).ToString("#,##0.00")
                         strPL = PackString(strPL, PackText)
                         strData = strData & strPL & vbTab
 
-                        strPerPL = CDbl(temp.ProfitLossPercent).ToString("#,##0.00")
+                        strPerPL = CDbl(oSymbol.ProfitLossPercent).ToString("#,##0.00")
                         strPerPL = PackString(strPerPL, PackText)
                         strData = strData & strPerPL & vbTab
 
                     ElseIf Me.ColumnType = ColType.Sell Then
 
-                        strPL = CDbl(temp.SellPL).ToString("#,##0.00")
+                        strPL = CDbl(oSymbol.SellPL).ToString("#,##0.00")
                         strPL = PackString(strPL, PackText)
                         strData = strData & strPL & vbTab
 
-                        strPerPL = CDbl(temp.SellPerPL).ToString("#,##0.00")
+                        strPerPL = CDbl(oSymbol.SellPerPL).ToString("#,##0.00")
                         strPerPL = PackString(strPerPL, PackText)
                         strData = strData & strPerPL & vbTab
 
@@ -268,15 +264,15 @@ Partial Public Class wcPortfolioSet
 
                     ' Lower and Upper may hold non-numeric text, which is printed as it is; only
                     ' numbers are reformatted.
-                    Value = temp.Lower
-                    If IsNumeric(Value) Then
-                        Value = CDbl(Value).ToString("#,##0.00")
+                    strLower = oSymbol.Lower
+                    If IsNumeric(strLower) Then
+                        strLower = CDbl(strLower).ToString("#,##0.00")
                     End If
 
-                    Value = PackString(Value, PackText)
-                    strData = strData & Value & vbTab
+                    strLower = PackString(strLower, PackText)
+                    strData = strData & strLower & vbTab
 
-                    strUpper = temp.Upper
+                    strUpper = oSymbol.Upper
                     If IsNumeric(strUpper) Then
                         strUpper = CDbl(strUpper).ToString("#,##0.00")
                     End If
@@ -368,41 +364,35 @@ Partial Public Class wcPortfolioSet
 
 #Region "CalTotal - Buy"
 
-    Private Sub CalCulateTotal(ByVal txtQty As Decimal, ByVal txtPrice As Decimal)
+    Private Sub CalCulateTotal(ByVal Qty As Decimal, ByVal Price As Decimal)
         Try
 
-            Dim oListOfSymbols_temp As clsSymbol
-            Dim X As Decimal = intCurRow - 2
+            Dim oSymbol As clsSymbol
+            Dim intIndex As Decimal = intCurRow - 2
 
-            oListOfSymbols_temp = oListOfSymbols.Symbols(CInt(X))
+            oSymbol = oListOfSymbols.Symbols(CInt(intIndex))
 
             Dim decPrice, decQty As Decimal
-            decPrice = ChkVal(txtPrice)
-            decQty = ChkVal(txtQty)
+            decPrice = ChkVal(Price)
+            decQty = ChkVal(Qty)
 
             ' A new buy quantity also becomes the sell quantity, overwriting any sell quantity
             ' entered before.
-            oListOfSymbols_temp.Price = decPrice
-            oListOfSymbols_temp.Qty = decQty
-            oListOfSymbols_temp.SellQty = decQty
-            oListOfSymbols.Symbols(CInt(X)) = oListOfSymbols_temp
+            oSymbol.Price = decPrice
+            oSymbol.Qty = decQty
+            oSymbol.SellQty = decQty
+            oListOfSymbols.Symbols(CInt(intIndex)) = oSymbol
 
-
-            Dim strSellQty As String = ""
-            strSellQty = oListOfSymbols_temp.SellQty
-            If strSellQty = 0 Then
-                strSellQty = ""
-            End If
             If Me.eColumnType = ColType.Sell Then
-                RefreshFontColor(oListOfSymbols_temp.Row, 7, GetCompareColor(0, oListOfSymbols_temp.SellChg))
-                RefreshTextMatrix(oListOfSymbols_temp.Row, 7, oListOfSymbols_temp.SellChg)
+                RefreshFontColor(oSymbol.Row, 7, GetCompareColor(0, oSymbol.SellChg))
+                RefreshTextMatrix(oSymbol.Row, 7, oSymbol.SellChg)
             End If
 
 
             ' Both Last and Sell figures are recalculated, so either column mode shows current
             ' values for this row.
-            oListOfSymbols.Symbols(CInt(X)).CalCulateLast(dblCM, dblVat)
-            oListOfSymbols.Symbols(CInt(X)).CalCulateSell(dblCM, dblVat)
+            oListOfSymbols.Symbols(CInt(intIndex)).CalCulateLast(dblCM, dblVat)
+            oListOfSymbols.Symbols(CInt(intIndex)).CalCulateSell(dblCM, dblVat)
 
             ' Every total is recalculated after the row changes, but only the pair for the current
             ' mode is shown below.
@@ -430,45 +420,45 @@ Partial Public Class wcPortfolioSet
             RefreshFontColor(intCurRow, 3, oVolumeColor)
             RefreshFontColor(intCurRow, 4, oValueColor)
             RefreshTextMatrix(intCurRow, 3, decQty)
-            RefreshTextMatrix(intCurRow, 4, oListOfSymbols_temp.Cost)
+            RefreshTextMatrix(intCurRow, 4, oSymbol.Cost)
 
             RaiseEvent ItemChange(0, intCurRow - 2, _
-                                    oListOfSymbols_temp.Symbol, _
-                                    oListOfSymbols_temp.Price, _
-                                    oListOfSymbols_temp.Qty, _
-                                    oListOfSymbols_temp.SellPrice, _
-                                    oListOfSymbols_temp.SellQty, _
-                                    oListOfSymbols_temp.Lower, _
-                                    oListOfSymbols_temp.Upper, Vat, CostMargin)
+                                    oSymbol.Symbol, _
+                                    oSymbol.Price, _
+                                    oSymbol.Qty, _
+                                    oSymbol.SellPrice, _
+                                    oSymbol.SellQty, _
+                                    oSymbol.Lower, _
+                                    oSymbol.Upper, Vat, CostMargin)
 
             Select Case eColumnType
                 Case ColType.Last
 
 
-                    Dim bColor As Color = GetCompareColor(0, oListOfSymbols_temp.ProfitLoss)
+                    Dim oColor As Color = GetCompareColor(0, oSymbol.ProfitLoss)
 
-                    RefreshFontColor(intCurRow, 8, bColor)
-                    RefreshTextMatrix(intCurRow, 8, oListOfSymbols_temp.ProfitLoss)
+                    RefreshFontColor(intCurRow, 8, oColor)
+                    RefreshTextMatrix(intCurRow, 8, oSymbol.ProfitLoss)
 
-                    bColor = GetCompareColor(0, oListOfSymbols_temp.ProfitLossPercent)
+                    oColor = GetCompareColor(0, oSymbol.ProfitLossPercent)
 
-                    RefreshFontColor(intCurRow, 9, bColor)
-                    RefreshTextMatrix(intCurRow, 9, Format(CDbl(oListOfSymbols_temp.ProfitLossPercent), "#,##0.00"))
+                    RefreshFontColor(intCurRow, 9, oColor)
+                    RefreshTextMatrix(intCurRow, 9, Format(CDbl(oSymbol.ProfitLossPercent), "#,##0.00"))
 
                     tstxtTotalPL.Text = Format(PLLast, "#,##0.00")
                     tstxtTotalPPL.Text = Format(PerPLLast, "#,##0.00")
                 Case ColType.Sell
 
 
-                    Dim bColor As Color = GetCompareColor(0, oListOfSymbols_temp.SellPL)
+                    Dim oColor As Color = GetCompareColor(0, oSymbol.SellPL)
 
-                    RefreshFontColor(intCurRow, 8, bColor)
-                    RefreshTextMatrix(intCurRow, 8, oListOfSymbols_temp.SellPL)
+                    RefreshFontColor(intCurRow, 8, oColor)
+                    RefreshTextMatrix(intCurRow, 8, oSymbol.SellPL)
 
-                    bColor = GetCompareColor(0, oListOfSymbols_temp.SellPerPL)
+                    oColor = GetCompareColor(0, oSymbol.SellPerPL)
 
-                    RefreshFontColor(intCurRow, 9, bColor)
-                    RefreshTextMatrix(intCurRow, 9, Format(CDbl(oListOfSymbols_temp.SellPerPL), "#,##0.00"))
+                    RefreshFontColor(intCurRow, 9, oColor)
+                    RefreshTextMatrix(intCurRow, 9, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
 
                     tstxtTotalPL.Text = Format(PLSell, "#,##0.00")
                     tstxtTotalPPL.Text = Format(PerPLSell, "#,##0.00")
@@ -486,26 +476,26 @@ Partial Public Class wcPortfolioSet
 
     Private Sub CheckChangeValue(ByVal index As Decimal, ByVal Price As Decimal)
         Try
-            Dim oListOfSymbols_temp As clsSymbol
+            Dim oSymbol As clsSymbol
 
-            oListOfSymbols_temp = oListOfSymbols.Symbols(CInt(index))
+            oSymbol = oListOfSymbols.Symbols(CInt(index))
 
             Dim ChangePort As Decimal
 
             ' Both branches give Last - Price, so PortChg is that difference whenever Price is not
             ' zero, and 0 otherwise; Last 12.50 against Price 12.00 gives 0.50.
-            If oListOfSymbols_temp.Last >= Price And Price <> 0 Then
-                ChangePort = oListOfSymbols_temp.Last - Price
-            ElseIf oListOfSymbols_temp.Last <= Price And Price <> 0 Then
-                ChangePort = oListOfSymbols_temp.Last - Price
+            If oSymbol.Last >= Price And Price <> 0 Then
+                ChangePort = oSymbol.Last - Price
+            ElseIf oSymbol.Last <= Price And Price <> 0 Then
+                ChangePort = oSymbol.Last - Price
 
             Else
                 ChangePort = 0
             End If
 
-            oListOfSymbols_temp.PortChg = ChangePort
+            oSymbol.PortChg = ChangePort
 
-            oListOfSymbols.Symbols(CInt(index)) = oListOfSymbols_temp
+            oListOfSymbols.Symbols(CInt(index)) = oSymbol
 
             Dim PortColor, ChangeColor As Color
 
@@ -518,27 +508,27 @@ Partial Public Class wcPortfolioSet
             ' Order matters: a zero Last, or no Prev and no Ipo to compare with, wins over the
             ' ceiling and floor checks, and the ceiling check wins over the floor check when both
             ' equal Last.
-            If oListOfSymbols_temp.Last = 0 OrElse (((oListOfSymbols_temp.Prev = 0)) And oListOfSymbols_temp.Ipo = 0) Then
+            If oSymbol.Last = 0 OrElse (((oSymbol.Prev = 0)) And oSymbol.Ipo = 0) Then
                 ChangeColor = oNoChgColor
-            ElseIf oListOfSymbols_temp.Last = oListOfSymbols_temp.Ceiling Then
+            ElseIf oSymbol.Last = oSymbol.Ceiling Then
                 ChangeColor = oCeilingColor
-            ElseIf oListOfSymbols_temp.Floor = oListOfSymbols_temp.Last Then
+            ElseIf oSymbol.Floor = oSymbol.Last Then
                 ChangeColor = oFloorColor
             Else
-                ChangeColor = GetCompareColor(0, oListOfSymbols_temp.Change)
+                ChangeColor = GetCompareColor(0, oSymbol.Change)
             End If
             ' Only Last mode repaints these cells and recalculates the row; in Sell mode PortChg
             ' is stored but not shown.
             If eColumnType = ColType.Last Then
 
-                RefreshFontColor(oListOfSymbols_temp.Row, 5, ChangeColor)
-                RefreshFontColor(oListOfSymbols_temp.Row, 7, PortColor)
-                RefreshTextMatrix(oListOfSymbols_temp.Row, 7, ChangePort)
+                RefreshFontColor(oSymbol.Row, 5, ChangeColor)
+                RefreshFontColor(oSymbol.Row, 7, PortColor)
+                RefreshTextMatrix(oSymbol.Row, 7, ChangePort)
 
                 ' CalCulateTotal works on the symbol at intCurRow - 2, not on index, so this call
                 ' only updates the right row when intCurRow already points at the grid row of
                 ' index.
-                CalCulateTotal(oListOfSymbols_temp.Qty, oListOfSymbols_temp.Price)
+                CalCulateTotal(oSymbol.Qty, oSymbol.Price)
             End If
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub CheckChangeValue ", ex.Message)
@@ -569,18 +559,18 @@ Partial Public Class wcPortfolioSet
 
     Private Sub GetWebService(ByVal Symbol As String)
         Try
-            Dim X As Double
-            Dim oListOfSymbols_temp As clsSymbol
+            Dim intIndex As Double
+            Dim oSymbol As clsSymbol
             Dim TempSymbol As String
 
             If Symbol = "" Then
                 Exit Sub
             End If
 
-            X = intCurRow - 2
-            oListOfSymbols_temp = oListOfSymbols.Symbols(X)
+            intIndex = intCurRow - 2
+            oSymbol = oListOfSymbols.Symbols(intIndex)
 
-            TempSymbol = oListOfSymbols_temp.Symbol
+            TempSymbol = oSymbol.Symbol
             ' A request is sent only when none is pending and the symbol differs from the row's
             ' own; FlagGetWs stays False afterwards, so later calls go to the price box until it
             ' is set back to True.
@@ -687,13 +677,13 @@ Partial Public Class wcPortfolioSet
 
     Private Sub ResizePictureBox()
         Try
-            Dim X As Double
+            Dim dblWidth As Double
             For K As Double = 1 To 11
                 ' Percent to pixels: 15% of an 800 px box is 120 px, raised to
                 ' arrMinWidthColumn(K) if that is larger. Column 0 is never resized.
-                X = Math.Round((arrColWidth(K) * Me.PictureBox1.Width) / 100)
-                If X < arrMinWidthColumn(K) Then X = arrMinWidthColumn(K)
-                oGridlist.ColumnWidth(K) = X
+                dblWidth = Math.Round((arrColWidth(K) * Me.PictureBox1.Width) / 100)
+                If dblWidth < arrMinWidthColumn(K) Then dblWidth = arrMinWidthColumn(K)
+                oGridlist.ColumnWidth(K) = dblWidth
             Next K
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub ResizePictureBox ", ex.Message)
@@ -727,19 +717,6 @@ Partial Public Class wcPortfolioSet
     ''' </summary>
     Private Sub RefreshTextMatrix(ByVal Row As Byte, ByVal Col As Byte, ByVal value As String)
         Try
-            Dim strOldValue As String
-            Dim strNewValue As String
-            strOldValue = oGridlist.TextMatrix(Row, Col)
-            strNewValue = value
-
-            If IsNumeric(strOldValue) Then
-                strOldValue = CDbl(strOldValue).ToString("#,##0.00")
-            End If
-
-            If IsNumeric(strNewValue) Then
-                strNewValue = CDbl(strNewValue).ToString("#,##0.00")
-            End If
-
             GetDC()
             ' The cell is stored and then redrawn at once with gDC, read after GetDC().
             oGridlist.TextMatrix(Row, Col) = value
