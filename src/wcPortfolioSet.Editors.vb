@@ -60,7 +60,7 @@ Partial Public Class wcPortfolioSet
     Private Sub tbPrice_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tbPrice.KeyPress
 
         Try
-            If Asc(e.KeyChar) = 13 Then
+            If Asc(e.KeyChar) = Keys.Enter Then
                 If tbPrice.Visible = True Then
 
                     Dim intIndex As Double = intCurRow - 2
@@ -158,7 +158,7 @@ Partial Public Class wcPortfolioSet
     End Sub
     Private Sub tbQty_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tbQty.KeyPress
         Try
-            If Asc(e.KeyChar) = 13 Then
+            If Asc(e.KeyChar) = Keys.Enter Then
                 If tbQty.Visible = True Then
 
                     Dim intIndex As Integer = intCurRow - 2
@@ -253,7 +253,7 @@ Partial Public Class wcPortfolioSet
         Try
             Dim strValue As String
             Dim strNewValueText As String
-            If Asc(e.KeyChar) = 13 Then
+            If Asc(e.KeyChar) = Keys.Enter Then
                 strValue = VatToolStripTextBox.Text
 
                 If CheckComplateNumberVatCM(strValue) = True Then
@@ -280,7 +280,7 @@ Partial Public Class wcPortfolioSet
         Try
             Dim strValue As String
             Dim strNewValueText As String
-            If Asc(e.KeyChar) = 13 Then
+            If Asc(e.KeyChar) = Keys.Enter Then
                 strValue = CostMarginToolStripTextBox.Text
 
                 If CheckComplateNumberVatCM(strValue) = True Then
@@ -305,7 +305,7 @@ Partial Public Class wcPortfolioSet
 
     Private Sub tbUpper_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tbUpper.KeyPress
         Try
-            If Asc(e.KeyChar) = 13 Then
+            If Asc(e.KeyChar) = Keys.Enter Then
 
                 Dim intIndex As Double = intCurRow - 2
                 Dim oSymbol As clsSymbol = oListOfSymbols.Symbols.Item(intIndex)
@@ -347,7 +347,7 @@ Partial Public Class wcPortfolioSet
 
     Private Sub tbLower_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tbLower.KeyPress
         Try
-            If Asc(e.KeyChar) = 13 Then
+            If Asc(e.KeyChar) = Keys.Enter Then
                 If tbLower.Visible = True Then
                     Dim intIndex As Double = intCurRow - 2
                     Dim oSymbol As clsSymbol = oListOfSymbols.Symbols.Item(intIndex)
@@ -386,7 +386,7 @@ Partial Public Class wcPortfolioSet
 #Region "Store All Symbol Sell Price "
     Private Sub tbSellPrice_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tbSellPrice.KeyPress
         Try
-            If Asc(e.KeyChar) = 13 Then
+            If Asc(e.KeyChar) = Keys.Enter Then
                 If tbSellPrice.Visible = True Then
 
                     Dim intIndex As Double = intCurRow - 2
@@ -453,7 +453,7 @@ Partial Public Class wcPortfolioSet
 
     Private Sub tbSellQty_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tbSellQty.KeyPress
         Try
-            If Asc(e.KeyChar) = 13 Then
+            If Asc(e.KeyChar) = Keys.Enter Then
                 If tbSellQty.Visible = True Then
                     Dim intIndex As Double = intCurRow - 2
                     Dim strVolumn As String = tbSellQty.Text

@@ -21,18 +21,18 @@ Partial Public Class wcPortfolioSet
                         ' OverflowException, which the Catch below reports.
                         Dim i As Byte = intCurRow - 2
 
-                        Dim oSymbol As clsSymbol = oListOfSymbols.Symbols.Item(i)
+                        Dim Symbol As clsSymbol = oListOfSymbols.Symbols.Item(i)
 
                         ' The new price is recalculated only for a numeric entry that differs from
                         ' the stored SellPerPL. Anything else restores the cell from the stored
                         ' value.
-                        If strPerPL <> "" AndAlso IsNumeric(strPerPL) AndAlso Convert.ToDouble(oSymbol.SellPerPL) <> CDbl(strPerPL) Then
-                            oListOfSymbols.Symbols.Item(i) = oSymbol
+                        If strPerPL <> "" AndAlso IsNumeric(strPerPL) AndAlso Convert.ToDouble(Symbol.SellPerPL) <> CDbl(strPerPL) Then
+                            oListOfSymbols.Symbols.Item(i) = Symbol
                             CalCulateNewPrice(CDbl(strPerPL), i)
                         Else
                             PerProfitLossTextBox.Text = ""
-                            RefreshFontColor(intCurRow, idx.PerPL, GetCompareColor(0, Convert.ToDouble(oSymbol.SellPerPL)))
-                            RefreshTextMatrix(intCurRow, idx.PerPL, Format(Convert.ToDouble(oSymbol.SellPerPL), "#,##0.00"))
+                            RefreshFontColor(intCurRow, idx.PerPL, GetCompareColor(0, Convert.ToDouble(Symbol.SellPerPL)))
+                            RefreshTextMatrix(intCurRow, idx.PerPL, Format(Convert.ToDouble(Symbol.SellPerPL), "#,##0.00"))
                         End If
                     End If
                 End If
@@ -50,7 +50,7 @@ Partial Public Class wcPortfolioSet
             Dim arrSplit() As String
             Dim _Symbol As clsSymbol
             Dim IndexRow As Byte
-            Dim oColor As Color
+            Dim bColor As Color
             Dim strResult As String
             ' Reading e.Result throws when the call failed or was cancelled. That case is treated
             ' like an empty result.
@@ -78,16 +78,16 @@ Partial Public Class wcPortfolioSet
                     IndexRow = _Symbol.Row ' ตำแหน่งที่เอาข้อมูลไปลงตาราง เพื่อง่ายในการเขียนโค้ด
                     ' Fields are last;change;ceiling;floor;ipo;prev. Only the first four are
                     ' required.
-                    Dim arrFields() As String = Split(arrSplit(i), ";")
-                    _Symbol.Last = ChkVal(arrFields(0))
-                    _Symbol.Change = ChkVal(arrFields(1))
-                    _Symbol.Ceiling = ChkVal(arrFields(2))
-                    _Symbol.Floor = ChkVal(arrFields(3))
+                    Dim strTemp() As String = Split(arrSplit(i), ";")
+                    _Symbol.Last = ChkVal(strTemp(0))
+                    _Symbol.Change = ChkVal(strTemp(1))
+                    _Symbol.Ceiling = ChkVal(strTemp(2))
+                    _Symbol.Floor = ChkVal(strTemp(3))
                     ' IPO and previous close are optional. A shorter entry keeps the earlier
                     ' values.
                     Try
-                        _Symbol.Ipo = ChkVal(arrFields(4))
-                        _Symbol.Prev = ChkVal(arrFields(5))
+                        _Symbol.Ipo = ChkVal(strTemp(4))
+                        _Symbol.Prev = ChkVal(strTemp(5))
                     Catch ex8 As Exception
                     End Try
 
@@ -108,26 +108,26 @@ Partial Public Class wcPortfolioSet
                     ' Colour precedence: no last price or no reference price means no-change
                     ' colour, then ceiling, then floor, then the sign of the change.
                     If _Symbol.Last = 0 OrElse (_Symbol.Prev = 0 AndAlso _Symbol.Ipo = 0) Then
-                        oColor = oNoChgColor
+                        bColor = oNoChgColor
 
                     ElseIf _Symbol.Last = _Symbol.Ceiling Then
-                        oColor = oCeilingColor
+                        bColor = oCeilingColor
 
                     ElseIf _Symbol.Last = _Symbol.Floor Then
-                        oColor = oFloorColor
+                        bColor = oFloorColor
                     Else
 
-                        oColor = GetCompareColor(0, _Symbol.Change)
+                        bColor = GetCompareColor(0, _Symbol.Change)
                     End If
                     oGridlist.TextUnderlineMatrix(IndexRow, idx.Last) = True
 
-                    oGridlist.ForeColorMatrix(IndexRow, idx.Last) = oColor
+                    oGridlist.ForeColorMatrix(IndexRow, idx.Last) = bColor
 
-                    oGridlist.ForeColorMatrix(IndexRow, idx.Symbol) = oColor
+                    oGridlist.ForeColorMatrix(IndexRow, idx.Symbol) = bColor
                     oGridlist.TextMatrix(IndexRow, idx.Last) = _Symbol.Last
 
-                    oColor = GetCompareColor(0, _Symbol.PortChg)
-                    oGridlist.ForeColorMatrix(IndexRow, idx.PortChg) = oColor
+                    bColor = GetCompareColor(0, _Symbol.PortChg)
+                    oGridlist.ForeColorMatrix(IndexRow, idx.PortChg) = bColor
                     oGridlist.TextMatrix(IndexRow, idx.PortChg) = _Symbol.PortChg
 
                     oGridlist.ForeColorMatrix(IndexRow, idx.SellPrice) = oNormalColor
@@ -135,16 +135,16 @@ Partial Public Class wcPortfolioSet
 
                     ' In Sell mode the PortChg column is overwritten with the sell-side change.
                     If eColumnType = ColType.Sell Then
-                        oColor = GetCompareColor(0, _Symbol.SellChg)
-                        oGridlist.ForeColorMatrix(IndexRow, idx.PortChg) = oColor
+                        bColor = GetCompareColor(0, _Symbol.SellChg)
+                        oGridlist.ForeColorMatrix(IndexRow, idx.PortChg) = bColor
                         oGridlist.TextMatrix(IndexRow, idx.PortChg) = _Symbol.SellChg
                     End If
-                    oColor = GetCompareColor(0, Convert.ToDouble(_Symbol.ProfitLoss))
-                    oGridlist.ForeColorMatrix(IndexRow, idx.PL) = oColor
+                    bColor = GetCompareColor(0, Convert.ToDouble(_Symbol.ProfitLoss))
+                    oGridlist.ForeColorMatrix(IndexRow, idx.PL) = bColor
                     oGridlist.TextMatrix(IndexRow, idx.PL) = _Symbol.ProfitLoss
 
-                    oColor = GetCompareColor(0, Convert.ToDouble(_Symbol.ProfitLossPercent))
-                    oGridlist.ForeColorMatrix(IndexRow, idx.PerPL) = oColor
+                    bColor = GetCompareColor(0, Convert.ToDouble(_Symbol.ProfitLossPercent))
+                    oGridlist.ForeColorMatrix(IndexRow, idx.PerPL) = bColor
                     oGridlist.TextMatrix(IndexRow, idx.PerPL) = Format(Convert.ToDouble(_Symbol.ProfitLossPercent), "#,##0.00")
                     oGridlist.ForeColorMatrix(IndexRow, idx.Lower) = oNormalColor
                     oGridlist.TextMatrix(IndexRow, idx.Lower) = _Symbol.Lower

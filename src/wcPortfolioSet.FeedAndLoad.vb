@@ -58,10 +58,10 @@ Partial Public Class wcPortfolioSet
                         oListOfSymbols.Symbols(i) = oSymbol
                         With oSymbol
                             If dblOldLast <> .Last AndAlso bFlash = True AndAlso eColumnType = ColType.Last Then
-                                oGridlist.FlashActive(dblRow, 5)
+                                oGridlist.FlashActive(dblRow, idx.Last)
                             End If
-                            RefreshFontColor(dblRow, 4, oValueColor)
-                            RefreshTextMatrix(dblRow, 4, CStr(.Cost))
+                            RefreshFontColor(dblRow, idx.Cost, oValueColor)
+                            RefreshTextMatrix(dblRow, idx.Cost, CStr(.Cost))
                             Dim oColorTemp As Color
                             ' No price, or no reference price, shows the no-change colour. Ceiling
                             ' is checked before floor, and both win over the sign of the change.
@@ -79,34 +79,34 @@ Partial Public Class wcPortfolioSet
                             ' is written in both modes.
                             Select Case eColumnType
                                 Case ColType.Last
-                                    RefreshFontColor(dblRow, 1, oColorTemp)
-                                    RefreshFontColor(dblRow, 5, oColorTemp)
+                                    RefreshFontColor(dblRow, idx.Symbol, oColorTemp)
+                                    RefreshFontColor(dblRow, idx.Last, oColorTemp)
                                     oColorTemp = GetCompareColor(0, .PortChg)
-                                    RefreshFontColor(dblRow, 7, oColorTemp)
-                                    RefreshTextMatrix(dblRow, 5, CStr(.Last))
-                                    RefreshTextMatrix(dblRow, 7, CStr(.PortChg))
+                                    RefreshFontColor(dblRow, idx.PortChg, oColorTemp)
+                                    RefreshTextMatrix(dblRow, idx.Last, CStr(.Last))
+                                    RefreshTextMatrix(dblRow, idx.PortChg, CStr(.PortChg))
 
                                     oColorTemp = GetCompareColor(0, CDbl(.ProfitLoss))
-                                    RefreshFontColor(dblRow, 8, oColorTemp)
-                                    RefreshTextMatrix(dblRow, 8, CStr(.ProfitLoss))
+                                    RefreshFontColor(dblRow, idx.PL, oColorTemp)
+                                    RefreshTextMatrix(dblRow, idx.PL, CStr(.ProfitLoss))
 
                                     oColorTemp = GetCompareColor(0, CDbl(.ProfitLossPercent))
-                                    RefreshFontColor(dblRow, 9, oColorTemp)
-                                    RefreshTextMatrix(dblRow, 9, Format(CDbl(.ProfitLossPercent), "#,##0.00"))
+                                    RefreshFontColor(dblRow, idx.PerPL, oColorTemp)
+                                    RefreshTextMatrix(dblRow, idx.PerPL, Format(CDbl(.ProfitLossPercent), "#,##0.00"))
 
                                 Case ColType.Sell
-                                    RefreshFontColor(dblRow, 1, oColorTemp)
-                                    RefreshFontColor(dblRow, 6, oNormalColor)
-                                    RefreshTextMatrix(dblRow, 6, CStr(.SellPrice))
-                                    RefreshFontColor(dblRow, 7, GetCompareColor(0, .SellChg))
-                                    RefreshTextMatrix(dblRow, 7, CStr(.SellChg))
+                                    RefreshFontColor(dblRow, idx.Symbol, oColorTemp)
+                                    RefreshFontColor(dblRow, idx.SellPrice, oNormalColor)
+                                    RefreshTextMatrix(dblRow, idx.SellPrice, CStr(.SellPrice))
+                                    RefreshFontColor(dblRow, idx.PortChg, GetCompareColor(0, .SellChg))
+                                    RefreshTextMatrix(dblRow, idx.PortChg, CStr(.SellChg))
 
                                     oColorTemp = GetCompareColor(0, CDbl(.SellPL))
-                                    RefreshFontColor(dblRow, 8, oColorTemp)
-                                    RefreshTextMatrix(dblRow, 8, CStr(.SellPL))
+                                    RefreshFontColor(dblRow, idx.PL, oColorTemp)
+                                    RefreshTextMatrix(dblRow, idx.PL, CStr(.SellPL))
                                     oColorTemp = GetCompareColor(0, CDbl(.SellPerPL))
-                                    RefreshFontColor(dblRow, 9, oColorTemp)
-                                    RefreshTextMatrix(dblRow, 9, Format(CDbl(.SellPerPL), "#,##0.00"))
+                                    RefreshFontColor(dblRow, idx.PerPL, oColorTemp)
+                                    RefreshTextMatrix(dblRow, idx.PerPL, Format(CDbl(.SellPerPL), "#,##0.00"))
                             End Select
                         End With
 

@@ -42,10 +42,10 @@ Partial Public Class wcPortfolioSet
                                 ' Cells are blanked first, so a value that fails to convert leaves
                                 ' the cell empty rather than showing the figure from the other
                                 ' mode.
-                                oGridlist.TextMatrix(byLine, 5) = ""
-                                oGridlist.TextMatrix(byLine, 7) = ""
-                                oGridlist.TextMatrix(byLine, 8) = ""
-                                oGridlist.TextMatrix(byLine, 9) = ""
+                                oGridlist.TextMatrix(byLine, idx.Last) = ""
+                                oGridlist.TextMatrix(byLine, idx.PortChg) = ""
+                                oGridlist.TextMatrix(byLine, idx.PL) = ""
+                                oGridlist.TextMatrix(byLine, idx.PerPL) = ""
 
                                 ' A zero Last, or both Prev and Ipo being zero, always gets the
                                 ' no-change colour. Ceiling is tested before Floor, so if both
@@ -64,21 +64,21 @@ Partial Public Class wcPortfolioSet
 
                                 ' Column 1 and column 5 share the price colour. Columns 7, 8 and 9
                                 ' are each coloured by the sign of their own value.
-                                oGridlist.ForeColorMatrix(byLine, 1) = oColor
-                                oGridlist.ForeColorMatrix(byLine, 5) = oColor
+                                oGridlist.ForeColorMatrix(byLine, idx.Symbol) = oColor
+                                oGridlist.ForeColorMatrix(byLine, idx.Last) = oColor
 
                                 oColor = GetCompareColor(0, oSymbol.PortChg)
-                                oGridlist.ForeColorMatrix(byLine, 7) = oColor
-                                oGridlist.TextMatrix(byLine, 5) = oSymbol.Last
-                                oGridlist.TextMatrix(byLine, 7) = oSymbol.PortChg
+                                oGridlist.ForeColorMatrix(byLine, idx.PortChg) = oColor
+                                oGridlist.TextMatrix(byLine, idx.Last) = oSymbol.Last
+                                oGridlist.TextMatrix(byLine, idx.PortChg) = oSymbol.PortChg
 
                                 oColor = GetCompareColor(0, CDbl(oSymbol.ProfitLoss))
-                                oGridlist.ForeColorMatrix(byLine, 8) = oColor
+                                oGridlist.ForeColorMatrix(byLine, idx.PL) = oColor
 
-                                oGridlist.TextMatrix(byLine, 8) = oSymbol.ProfitLoss
+                                oGridlist.TextMatrix(byLine, idx.PL) = oSymbol.ProfitLoss
                                 oColor = GetCompareColor(0, CDbl(oSymbol.ProfitLossPercent))
-                                oGridlist.ForeColorMatrix(byLine, 9) = oColor
-                                oGridlist.TextMatrix(byLine, 9) = Format(CDbl(oSymbol.ProfitLossPercent), "#,##0.00")
+                                oGridlist.ForeColorMatrix(byLine, idx.PerPL) = oColor
+                                oGridlist.TextMatrix(byLine, idx.PerPL) = Format(CDbl(oSymbol.ProfitLossPercent), "#,##0.00")
 
                             End If
                             byLine = CByte(byLine + 1)
@@ -119,22 +119,22 @@ Partial Public Class wcPortfolioSet
 
                             If oSymbol.Symbol <> "" Then
                                 byLine = CByte(oSymbol.Row)
-                                oGridlist.TextMatrix(byLine, 5) = ""
-                                oGridlist.TextMatrix(byLine, 7) = ""
-                                oGridlist.TextMatrix(byLine, 8) = ""
-                                oGridlist.TextMatrix(byLine, 9) = ""
-                                oGridlist.ForeColorMatrix(byLine, 7) = GetCompareColor(0, oSymbol.SellChg)
-                                oGridlist.TextMatrix(byLine, 7) = oSymbol.SellChg
+                                oGridlist.TextMatrix(byLine, idx.Last) = ""
+                                oGridlist.TextMatrix(byLine, idx.PortChg) = ""
+                                oGridlist.TextMatrix(byLine, idx.PL) = ""
+                                oGridlist.TextMatrix(byLine, idx.PerPL) = ""
+                                oGridlist.ForeColorMatrix(byLine, idx.PortChg) = GetCompareColor(0, oSymbol.SellChg)
+                                oGridlist.TextMatrix(byLine, idx.PortChg) = oSymbol.SellChg
 
 
                                 strSellPrice = oSymbol.SellPrice
-                                oGridlist.ForeColorMatrix(byLine, 6) = oNormalColor
+                                oGridlist.ForeColorMatrix(byLine, idx.SellPrice) = oNormalColor
                                 ' CDbl throws on a SellPrice that is not numeric. The error is
                                 ' reported, and the remaining symbols are left unrefreshed.
                                 If CDbl(strSellPrice) <> 0 Then
-                                    oGridlist.TextMatrix(byLine, 6) = strSellPrice
+                                    oGridlist.TextMatrix(byLine, idx.SellPrice) = strSellPrice
                                 Else
-                                    oGridlist.TextMatrix(byLine, 6) = oSymbol.SellPrice
+                                    oGridlist.TextMatrix(byLine, idx.SellPrice) = oSymbol.SellPrice
                                 End If
 
                                 dblSellPL = CDbl(oSymbol.SellPL)
@@ -142,11 +142,11 @@ Partial Public Class wcPortfolioSet
 
                                 oColor = GetCompareColor(0, dblSellPL)
 
-                                oGridlist.ForeColorMatrix(oSymbol.Row, 8) = oColor
-                                oGridlist.TextMatrix(oSymbol.Row, 8) = dblSellPL
+                                oGridlist.ForeColorMatrix(oSymbol.Row, idx.PL) = oColor
+                                oGridlist.TextMatrix(oSymbol.Row, idx.PL) = dblSellPL
                                 oColor = GetCompareColor(0, dblSellPerPL)
-                                oGridlist.ForeColorMatrix(oSymbol.Row, 9) = oColor
-                                oGridlist.TextMatrix(oSymbol.Row, 9) = Format(CDbl(dblSellPerPL), "#,##0.00")
+                                oGridlist.ForeColorMatrix(oSymbol.Row, idx.PerPL) = oColor
+                                oGridlist.TextMatrix(oSymbol.Row, idx.PerPL) = Format(CDbl(dblSellPerPL), "#,##0.00")
                             End If
 
                             byLine = CByte(byLine + 1)
@@ -251,7 +251,7 @@ Partial Public Class wcPortfolioSet
 
             ' Alerts are removed and cells cleared only when the symbol cell holds text. An empty
             ' row skips straight to the totals.
-            If oGridlist.TextMatrix(intCurRow, 1) <> "" Then
+            If oGridlist.TextMatrix(intCurRow, idx.Symbol) <> "" Then
                 RaiseEvent RemoveAlert(strSymbol, CStr(oSymbol.Price), ">=", "", "Port: ")
                 RaiseEvent RemoveAlert(strSymbol, CStr(oSymbol.Price), "<=", "", "Port: ")
                 For y As Double = 1 To oGridlist.Cols
@@ -330,7 +330,7 @@ Partial Public Class wcPortfolioSet
             ' fewer than three rows the loop does not run. Only column 5 of each data row gets the
             ' background colour.
             For i As Byte = 2 To oGridlist.Rows - 1
-                oGridlist.BackColorMatrix(i, 5) = oBgColor
+                oGridlist.BackColorMatrix(i, idx.Last) = oBgColor
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetBgColor ", ex.Message)
@@ -520,7 +520,7 @@ Partial Public Class wcPortfolioSet
             End If
             Dim strSymbol As String
             strSymbol = ""
-            strSymbol = oGridlist.TextMatrix(intCurRow, 1)
+            strSymbol = oGridlist.TextMatrix(intCurRow, idx.Symbol)
 
             If strSymbol = "" Then
                 ComboBox_AutoComplete.Text = ""
@@ -533,12 +533,12 @@ Partial Public Class wcPortfolioSet
 
             ' The symbol entry box is laid over column 1 of the chosen row, taking that column's
             ' width and the grid's row height.
-            dblLeft = oGridlist.GetCellLeft(intCurRow, 1)
-            dblTop = oGridlist.GetCellTop(intCurRow, 1)
+            dblLeft = oGridlist.GetCellLeft(intCurRow, idx.Symbol)
+            dblTop = oGridlist.GetCellTop(intCurRow, idx.Symbol)
 
             ComboBox_AutoComplete.Left = CInt(dblLeft)
             ComboBox_AutoComplete.Top = CInt(dblTop)
-            ComboBox_AutoComplete.Width = oGridlist.ColumnWidth(1)
+            ComboBox_AutoComplete.Width = oGridlist.ColumnWidth(idx.Symbol)
             ComboBox_AutoComplete.Height = oGridlist.RowHeight
             ComboBox_AutoComplete.Visible = True
             ComboBox_AutoComplete.Focus()

@@ -112,14 +112,14 @@ Partial Public Class wcPortfolioSet
                 clickRow = oGridlist.RowSel
                 clickColumn = oGridlist.ColSel
 
-                strText = oGridlist.TextMatrix(clickRow, 1)
+                strText = oGridlist.TextMatrix(clickRow, idx.Symbol)
                 ' Rows 0 and 1 and rows without a symbol never raise DoubleClickColumn.
                 If clickRow <= 1 Or strText = "" Then Exit Sub
 
                 If e.Button = Windows.Forms.MouseButtons.Left Then  ''Left (Double click)
                     If eColumnType = ColType.Last Then
                         ' Only the last-price column in Last mode reacts to a double-click.
-                        If clickColumn = 5 Then RaiseEvent DoubleClickColumn(strText, clickRow, clickColumn)
+                        If clickColumn = idx.Last Then RaiseEvent DoubleClickColumn(strText, clickRow, clickColumn)
                     End If
                 End If
 
@@ -151,8 +151,8 @@ Partial Public Class wcPortfolioSet
                         RaiseEvent OpenWith("")
                     ElseIf currentRow > 1 Then
                         ' "Enter" is treated as placeholder text and never passed on as a symbol.
-                        If oGridlist.TextMatrix(currentRow, 1) <> "Enter" Then
-                            RaiseEvent OpenWith(oGridlist.TextMatrix(currentRow, 1))
+                        If oGridlist.TextMatrix(currentRow, idx.Symbol) <> "Enter" Then
+                            RaiseEvent OpenWith(oGridlist.TextMatrix(currentRow, idx.Symbol))
                         Else
                             RaiseEvent OpenWith("")
                         End If
@@ -164,7 +164,7 @@ Partial Public Class wcPortfolioSet
                 End If
 
                 ' Dragging starts only from a symbol cell in column 1 below row 1.
-                If ((currentRow = 1) OrElse (clickColumn <> 1)) Then Exit Sub
+                If ((currentRow = 1) OrElse (clickColumn <> idx.Symbol)) Then Exit Sub
                 If e.Button = Windows.Forms.MouseButtons.Left Then  ''Left
                     If oGridlist.TextMatrix(currentRow, clickColumn) <> "" AndAlso oGridlist.TextMatrix(currentRow, clickColumn) <> "Enter" Then
                         RaiseEvent Drag(oGridlist.TextMatrix(currentRow, clickColumn), oGridlist.ForeColorMatrix(currentRow, clickColumn))
@@ -196,9 +196,9 @@ Partial Public Class wcPortfolioSet
 
             ' The symbol editor opens even on an empty row. The other editors need a symbol in
             ' column 1.
-            If Col = 1 AndAlso intCurRow > 1 Then
+            If Col = idx.Symbol AndAlso intCurRow > 1 Then
                 Dim strText As String
-                strText = oGridlist.TextMatrix(intCurRow, 1)
+                strText = oGridlist.TextMatrix(intCurRow, idx.Symbol)
                 If strText = "" Then
                     ComboBox_AutoComplete.Text = ""
                 Else
@@ -218,15 +218,15 @@ Partial Public Class wcPortfolioSet
                 ComboBox_AutoComplete.Visible = False
             End If
 
-            If Col = 2 AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, 1) <> "" Then
+            If Col = idx.Price AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, idx.Symbol) <> "" Then
                 tbPrice.Clear()
-                tbPrice.Text = oGridlist.TextMatrix(intCurRow, 2)
-                tbPrice.SelectionLength = Len(oGridlist.TextMatrix(intCurRow, 2))
-                X1 = oGridlist.GetCellLeft(intCurRow, 2)
-                Y1 = oGridlist.GetCellTop(intCurRow, 2)
+                tbPrice.Text = oGridlist.TextMatrix(intCurRow, idx.Price)
+                tbPrice.SelectionLength = Len(oGridlist.TextMatrix(intCurRow, idx.Price))
+                X1 = oGridlist.GetCellLeft(intCurRow, idx.Price)
+                Y1 = oGridlist.GetCellTop(intCurRow, idx.Price)
                 tbPrice.Left = X1
                 tbPrice.Top = Y1
-                tbPrice.Width = oGridlist.ColumnWidth(2)
+                tbPrice.Width = oGridlist.ColumnWidth(idx.Price)
                 tbPrice.Visible = True
                 tbPrice.Focus()
                 Exit Sub
@@ -234,15 +234,15 @@ Partial Public Class wcPortfolioSet
                 tbPrice.Visible = False
             End If
 
-            If Col = 3 AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, 1) <> "" Then
+            If Col = idx.Qty AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, idx.Symbol) <> "" Then
                 tbQty.Clear()
-                tbQty.Text = oGridlist.TextMatrix(intCurRow, 3)
-                tbQty.SelectionLength = Len(oGridlist.TextMatrix(intCurRow, 3))
-                X1 = oGridlist.GetCellLeft(intCurRow, 3)
-                Y1 = oGridlist.GetCellTop(intCurRow, 3)
+                tbQty.Text = oGridlist.TextMatrix(intCurRow, idx.Qty)
+                tbQty.SelectionLength = Len(oGridlist.TextMatrix(intCurRow, idx.Qty))
+                X1 = oGridlist.GetCellLeft(intCurRow, idx.Qty)
+                Y1 = oGridlist.GetCellTop(intCurRow, idx.Qty)
                 tbQty.Left = X1
                 tbQty.Top = Y1
-                tbQty.Width = oGridlist.ColumnWidth(3)
+                tbQty.Width = oGridlist.ColumnWidth(idx.Qty)
                 tbQty.Visible = True
                 tbQty.Focus()
                 Exit Sub
@@ -251,15 +251,15 @@ Partial Public Class wcPortfolioSet
             End If
 
             ' Sell price and P/L percent can be edited only in Sell mode.
-            If Col = 6 AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, 1) <> "" AndAlso eColumnType = ColType.Sell Then
+            If Col = idx.SellPrice AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, idx.Symbol) <> "" AndAlso eColumnType = ColType.Sell Then
                 tbSellPrice.Clear()
-                tbSellPrice.Text = oGridlist.TextMatrix(intCurRow, 6)
-                tbSellPrice.SelectionLength = Len(oGridlist.TextMatrix(intCurRow, 6))
-                X1 = oGridlist.GetCellLeft(intCurRow, 6)
-                Y1 = oGridlist.GetCellTop(intCurRow, 6)
+                tbSellPrice.Text = oGridlist.TextMatrix(intCurRow, idx.SellPrice)
+                tbSellPrice.SelectionLength = Len(oGridlist.TextMatrix(intCurRow, idx.SellPrice))
+                X1 = oGridlist.GetCellLeft(intCurRow, idx.SellPrice)
+                Y1 = oGridlist.GetCellTop(intCurRow, idx.SellPrice)
                 tbSellPrice.Left = X1
                 tbSellPrice.Top = Y1
-                tbSellPrice.Width = oGridlist.ColumnWidth(6)
+                tbSellPrice.Width = oGridlist.ColumnWidth(idx.SellPrice)
                 tbSellPrice.Visible = True
                 tbSellPrice.Focus()
                 Exit Sub
@@ -267,10 +267,10 @@ Partial Public Class wcPortfolioSet
                 tbSellPrice.Visible = False
             End If
 
-            If Col = 9 AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, 1) <> "" AndAlso eColumnType = ColType.Sell Then
+            If Col = idx.PerPL AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, idx.Symbol) <> "" AndAlso eColumnType = ColType.Sell Then
                 PerProfitLossTextBox.Clear()
                 Dim StrGridText As String
-                StrGridText = oGridlist.TextMatrix(intCurRow, 9)
+                StrGridText = oGridlist.TextMatrix(intCurRow, idx.PerPL)
                 ' An empty or non-numeric cell is shown as 0.00. Otherwise any "%" is dropped and
                 ' the value is reformatted, for example "1234.5" becomes "1,234.50".
                 If StrGridText = "" Then
@@ -293,15 +293,15 @@ Partial Public Class wcPortfolioSet
                 PerProfitLossTextBox.Visible = False
             End If
 
-            If Col = 10 AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, 1) <> "" Then
+            If Col = idx.Lower AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, idx.Symbol) <> "" Then
                 tbLower.Clear()
-                tbLower.Text = oGridlist.TextMatrix(intCurRow, 10)
-                tbLower.SelectionLength = Len(oGridlist.TextMatrix(intCurRow, 10))
-                X1 = oGridlist.GetCellLeft(intCurRow, 10)
-                Y1 = oGridlist.GetCellTop(intCurRow, 10)
+                tbLower.Text = oGridlist.TextMatrix(intCurRow, idx.Lower)
+                tbLower.SelectionLength = Len(oGridlist.TextMatrix(intCurRow, idx.Lower))
+                X1 = oGridlist.GetCellLeft(intCurRow, idx.Lower)
+                Y1 = oGridlist.GetCellTop(intCurRow, idx.Lower)
                 tbLower.Left = X1
                 tbLower.Top = Y1
-                tbLower.Width = oGridlist.ColumnWidth(10)
+                tbLower.Width = oGridlist.ColumnWidth(idx.Lower)
                 tbLower.Visible = True
                 tbLower.Focus()
                 Exit Sub
@@ -309,15 +309,15 @@ Partial Public Class wcPortfolioSet
                 tbLower.Visible = False
             End If
 
-            If Col = 11 AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, 1) <> "" Then
+            If Col = idx.Upper AndAlso intCurRow > 1 AndAlso oGridlist.TextMatrix(intCurRow, idx.Symbol) <> "" Then
                 tbUpper.Clear()
-                tbUpper.Text = oGridlist.TextMatrix(intCurRow, 11)
-                tbUpper.SelectionLength = Len(oGridlist.TextMatrix(intCurRow, 11))
-                X1 = oGridlist.GetCellLeft(intCurRow, 11)
-                Y1 = oGridlist.GetCellTop(intCurRow, 11)
+                tbUpper.Text = oGridlist.TextMatrix(intCurRow, idx.Upper)
+                tbUpper.SelectionLength = Len(oGridlist.TextMatrix(intCurRow, idx.Upper))
+                X1 = oGridlist.GetCellLeft(intCurRow, idx.Upper)
+                Y1 = oGridlist.GetCellTop(intCurRow, idx.Upper)
                 tbUpper.Left = X1
                 tbUpper.Top = Y1
-                tbUpper.Width = oGridlist.ColumnWidth(11)
+                tbUpper.Width = oGridlist.ColumnWidth(idx.Upper)
                 tbUpper.Visible = True
                 tbUpper.Focus()
                 Exit Sub
@@ -408,17 +408,17 @@ Partial Public Class wcPortfolioSet
     ''' </summary>
     Private Sub CheckRemoveLowerUpper(ByVal R As Integer)
         Dim strSymbol As String, strLast As String
-        If oGridlist.TextMatrix(R, 1) = "" Then
+        If oGridlist.TextMatrix(R, idx.Symbol) = "" Then
             Exit Sub
         Else
-            strSymbol = oGridlist.TextMatrix(R, 1) : strLast = oGridlist.TextMatrix(R, 2)
+            strSymbol = oGridlist.TextMatrix(R, idx.Symbol) : strLast = oGridlist.TextMatrix(R, idx.Price)
             ' When the row already holds the text in the editor, the same symbol was re-entered
             ' and its alerts are kept.
-            If oGridlist.TextMatrix(R, 1) = ComboBox_AutoComplete.Text Then Exit Sub
-            If oGridlist.TextMatrix(R, 10) <> "" Then
+            If oGridlist.TextMatrix(R, idx.Symbol) = ComboBox_AutoComplete.Text Then Exit Sub
+            If oGridlist.TextMatrix(R, idx.Lower) <> "" Then
                 RaiseEvent RemoveAlert(strSymbol, strLast, "<=", "", "Port: ")
             End If
-            If oGridlist.TextMatrix(R, 11) <> "" Then
+            If oGridlist.TextMatrix(R, idx.Upper) <> "" Then
                 RaiseEvent RemoveAlert(strSymbol, strLast, ">=", "", "Port: ")
             End If
         End If
@@ -438,7 +438,7 @@ Partial Public Class wcPortfolioSet
 
                 ' Clears every non-empty cell of the row before the new symbol is written, so
                 ' nothing from the previous symbol survives.
-                If oGridlist.TextMatrix(intCurRow, 1) <> "" Then
+                If oGridlist.TextMatrix(intCurRow, idx.Symbol) <> "" Then
                     For i = 1 To oGridlist.Cols
                         If oGridlist.TextMatrix(intCurRow, CInt(i)) <> "" Then
                             RefreshTextMatrix(CByte(intCurRow), CByte(i), "")
@@ -479,7 +479,7 @@ Partial Public Class wcPortfolioSet
                 oSymbol.Row = intCurRow
                 oListOfSymbols.Symbols(intRowIndex) = oSymbol
 
-                RefreshFontColor(CByte(intCurRow), 7, oNoChgColor)
+                RefreshFontColor(CByte(intCurRow), idx.PortChg, oNoChgColor)
                 ' Colour priority: a zero last price, or no previous close and no IPO price, gives
                 ' the no-change colour. Otherwise ceiling beats floor, and only then does the sign
                 ' of the change decide.
@@ -499,36 +499,36 @@ Partial Public Class wcPortfolioSet
                     End If
                 End If
 
-                If eColumnType = ColType.Last Then RefreshFontColor(CByte(intCurRow), 5, CompareColor)
-                RefreshFontColor(CByte(intCurRow), 1, CompareColor)
-                RefreshTextMatrix(CByte(intCurRow), 1, strSymbol)
+                If eColumnType = ColType.Last Then RefreshFontColor(CByte(intCurRow), idx.Last, CompareColor)
+                RefreshFontColor(CByte(intCurRow), idx.Symbol, CompareColor)
+                RefreshTextMatrix(CByte(intCurRow), idx.Symbol, strSymbol)
 
                 ' Column 5 holds the last price only in Last mode. It is underlined there because
                 ' a double-click on it raises DoubleClickColumn.
                 If eColumnType = ColType.Last Then
-                    oGridlist.TextUnderlineMatrix(intCurRow, 5) = True
-                    RefreshTextMatrix(CByte(intCurRow), 5, CStr(Last))
+                    oGridlist.TextUnderlineMatrix(intCurRow, idx.Last) = True
+                    RefreshTextMatrix(CByte(intCurRow), idx.Last, CStr(Last))
                 End If
 
                 ' A new symbol starts with zero price, quantity, cost and sell price. The user
                 ' fills these in through the cell editors.
-                RefreshFontColor(CByte(intCurRow), 2, oValueColor)
-                RefreshTextMatrix(CByte(intCurRow), 2, "0.00")
+                RefreshFontColor(CByte(intCurRow), idx.Price, oValueColor)
+                RefreshTextMatrix(CByte(intCurRow), idx.Price, "0.00")
 
-                RefreshFontColor(CByte(intCurRow), 3, oVolumeColor)
-                RefreshTextMatrix(CByte(intCurRow), 3, "0")
+                RefreshFontColor(CByte(intCurRow), idx.Qty, oVolumeColor)
+                RefreshTextMatrix(CByte(intCurRow), idx.Qty, "0")
 
-                RefreshFontColor(CByte(intCurRow), 4, oValueColor)
-                RefreshTextMatrix(CByte(intCurRow), 4, "0.00")
+                RefreshFontColor(CByte(intCurRow), idx.Cost, oValueColor)
+                RefreshTextMatrix(CByte(intCurRow), idx.Cost, "0.00")
 
-                RefreshFontColor(CByte(intCurRow), 7, oNoChgColor)
-                RefreshTextMatrix(CByte(intCurRow), 7, "0.00")
+                RefreshFontColor(CByte(intCurRow), idx.PortChg, oNoChgColor)
+                RefreshTextMatrix(CByte(intCurRow), idx.PortChg, "0.00")
 
-                RefreshFontColor(CByte(intCurRow), 6, oNormalColor)
-                RefreshTextMatrix(CByte(intCurRow), 6, "0.00")
+                RefreshFontColor(CByte(intCurRow), idx.SellPrice, oNormalColor)
+                RefreshTextMatrix(CByte(intCurRow), idx.SellPrice, "0.00")
 
-                RefreshFontColor(CByte(intCurRow), 7, oNoChgColor)
-                RefreshTextMatrix(CByte(intCurRow), 7, "0.00")
+                RefreshFontColor(CByte(intCurRow), idx.PortChg, oNoChgColor)
+                RefreshTextMatrix(CByte(intCurRow), idx.PortChg, "0.00")
 
                 ' Totals are recalculated over the whole list only after this symbol is stored, so
                 ' they include the new row.
@@ -552,24 +552,24 @@ Partial Public Class wcPortfolioSet
                 Select Case eColumnType
                     Case ColType.Last
                         CompareColor = GetCompareColor(0, CDbl(oSymbol.ProfitLoss))
-                        RefreshFontColor(CByte(oSymbol.Row), 8, CompareColor)
-                        RefreshTextMatrix(CByte(oSymbol.Row), 8, CStr(oSymbol.ProfitLoss))
+                        RefreshFontColor(CByte(oSymbol.Row), idx.PL, CompareColor)
+                        RefreshTextMatrix(CByte(oSymbol.Row), idx.PL, CStr(oSymbol.ProfitLoss))
 
                         CompareColor = GetCompareColor(0, CDbl(oSymbol.ProfitLossPercent))
-                        RefreshFontColor(CByte(oSymbol.Row), 9, CompareColor)
-                        RefreshTextMatrix(CByte(oSymbol.Row), 9, Format(CDbl(oSymbol.ProfitLossPercent), "#,##0.00"))
+                        RefreshFontColor(CByte(oSymbol.Row), idx.PerPL, CompareColor)
+                        RefreshTextMatrix(CByte(oSymbol.Row), idx.PerPL, Format(CDbl(oSymbol.ProfitLossPercent), "#,##0.00"))
 
                         tstxtTotalPL.Text = Format(TotalPLLast, "#,##0.00")
                         tstxtTotalPPL.Text = Format(TotalPerPLLast, "#,##0.00")
 
                     Case ColType.Sell
                         CompareColor = GetCompareColor(0, CDbl(oSymbol.SellPL))
-                        RefreshFontColor(CByte(oSymbol.Row), 8, CompareColor)
-                        RefreshTextMatrix(CByte(oSymbol.Row), 8, CStr(oSymbol.SellPL))
+                        RefreshFontColor(CByte(oSymbol.Row), idx.PL, CompareColor)
+                        RefreshTextMatrix(CByte(oSymbol.Row), idx.PL, CStr(oSymbol.SellPL))
 
                         CompareColor = GetCompareColor(0, CDbl(oSymbol.SellPerPL))
-                        RefreshFontColor(CByte(oSymbol.Row), 9, CompareColor)
-                        RefreshTextMatrix(CByte(oSymbol.Row), 9, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
+                        RefreshFontColor(CByte(oSymbol.Row), idx.PerPL, CompareColor)
+                        RefreshTextMatrix(CByte(oSymbol.Row), idx.PerPL, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
 
                         tstxtTotalPL.Text = Format(TotalPLSell, "#,##0.00")
                         tstxtTotalPPL.Text = Format(TotalPerPLSell, "#,##0.00")
@@ -602,7 +602,7 @@ Partial Public Class wcPortfolioSet
             If ComboBox_AutoComplete.Visible = False Then Exit Sub
             ' Character 13 is Enter. This path commits only when bAutoComplete is False, mirroring
             ' the KeyDown handler.
-            If Asc(e.KeyChar) = 13 Then
+            If Asc(e.KeyChar) = Keys.Enter Then
                 If bAutoComplete = False Then
                     FlagKeyDown = False
                     strKeyCode = ComboBox_AutoComplete.Text.ToUpper

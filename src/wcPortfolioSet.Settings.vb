@@ -252,9 +252,9 @@ Partial Public Class wcPortfolioSet
             ' Column 2 is left as it is on the final grid row, while column 4 is coloured on every
             ' row.
             If intValue <> oGridlist.Rows Then
-                RefreshFontColor(intValue, 2, oValueColor)
+                RefreshFontColor(intValue, idx.Price, oValueColor)
             End If
-            RefreshFontColor(intValue, 4, oValueColor)
+            RefreshFontColor(intValue, idx.Cost, oValueColor)
         Next
     End Sub
 
@@ -270,11 +270,11 @@ Partial Public Class wcPortfolioSet
                 If objInfo.Symbol <> "" Then
                     intRow = objInfo.Row
 
-                    RefreshFontColor(intRow, 11, oNormalColor)
-                    RefreshFontColor(intRow, 10, oNormalColor)
+                    RefreshFontColor(intRow, idx.Upper, oNormalColor)
+                    RefreshFontColor(intRow, idx.Lower, oNormalColor)
                     ' Column 6 is reset only in Sell mode.
                     If eColumnType = ColType.Sell Then
-                        RefreshFontColor(intRow, 6, oNormalColor)
+                        RefreshFontColor(intRow, idx.SellPrice, oNormalColor)
                     End If
                 End If
             Next
@@ -301,7 +301,7 @@ Partial Public Class wcPortfolioSet
                         Case ColType.Last
                             Dim dblPortChg As Double = objInfo.PortChg
                             oColor = GetCompareColor(0, dblPortChg)
-                            RefreshFontColor(intRow, 7, oColor)
+                            RefreshFontColor(intRow, idx.PortChg, oColor)
                             ' The order of these checks matters: missing price data wins over
                             ' ceiling and floor, and ceiling and floor win over the direction of
                             ' change.
@@ -315,25 +315,25 @@ Partial Public Class wcPortfolioSet
                                 oColor = GetCompareColor(0, objInfo.Change)
                             End If
                             ' The columns 1 and 5 always share the same colour.
-                            RefreshFontColor(intRow, 1, oColor)
-                            RefreshFontColor(intRow, 5, oColor)
+                            RefreshFontColor(intRow, idx.Symbol, oColor)
+                            RefreshFontColor(intRow, idx.Last, oColor)
                             Dim dblPL As Double = objInfo.ProfitLoss
                             oColor = GetCompareColor(0, dblPL)
-                            RefreshFontColor(intRow, 8, oColor)
+                            RefreshFontColor(intRow, idx.PL, oColor)
                             Dim dblPerPL As Double = objInfo.ProfitLossPercent
                             oColor = GetCompareColor(0, dblPerPL)
-                            RefreshFontColor(intRow, 9, oColor)
+                            RefreshFontColor(intRow, idx.PerPL, oColor)
 
                             oListOfSymbols.CalToTalPLLast()
                             oListOfSymbols.CalToTalperPLLast()
                         Case ColType.Sell
-                            RefreshFontColor(objInfo.Row, 7, GetCompareColor(0, objInfo.SellChg))
+                            RefreshFontColor(objInfo.Row, idx.PortChg, GetCompareColor(0, objInfo.SellChg))
                             Dim dblSellPL As Double = objInfo.SellPL
                             oColor = GetCompareColor(0, dblSellPL)
-                            RefreshFontColor(intRow, 8, oColor)
+                            RefreshFontColor(intRow, idx.PL, oColor)
                             Dim dblPerPL As Double = objInfo.SellPerPL
                             oColor = GetCompareColor(0, dblPerPL)
-                            RefreshFontColor(intRow, 9, oColor)
+                            RefreshFontColor(intRow, idx.PerPL, oColor)
 
                             oListOfSymbols.CalToTalPLSell()
                             oListOfSymbols.CalToTalperPLSell()
@@ -351,7 +351,7 @@ Partial Public Class wcPortfolioSet
             ' Column 3 is coloured on grid rows 2 up to, but not including, the final grid row.
             For intValue = 2 To oGridlist.Rows
                 If intValue <> oGridlist.Rows Then
-                    RefreshFontColor(intValue, 3, oVolumeColor)
+                    RefreshFontColor(intValue, idx.Qty, oVolumeColor)
                 End If
             Next
         Catch ex As Exception
@@ -390,25 +390,25 @@ Partial Public Class wcPortfolioSet
                     ' for every row.
                     RaiseEvent ItemChange(0, "", objInfo.Symbol, objInfo.Price, objInfo.Qty, objInfo.SellPrice, objInfo.SellQty, objInfo.Lower, objInfo.Upper, Vat, CostMargin)
 
-                    RefreshFontColor(dblRow, 4, oValueColor)
-                    RefreshTextMatrix(dblRow, 4, objInfo.Cost)
+                    RefreshFontColor(dblRow, idx.Cost, oValueColor)
+                    RefreshTextMatrix(dblRow, idx.Cost, objInfo.Cost)
                     Select Case eColumnType
                         Case ColType.Last
                             ofColor = GetCompareColor(0, objInfo.ProfitLoss)
-                            RefreshFontColor(dblRow, 8, ofColor)
-                            RefreshTextMatrix(dblRow, 8, objInfo.ProfitLoss)
+                            RefreshFontColor(dblRow, idx.PL, ofColor)
+                            RefreshTextMatrix(dblRow, idx.PL, objInfo.ProfitLoss)
 
                             ofColor = GetCompareColor(0, objInfo.ProfitLossPercent)
-                            RefreshFontColor(dblRow, 9, ofColor)
-                            RefreshTextMatrix(dblRow, 9, Format(CDbl(objInfo.ProfitLossPercent), "#,##0.00"))
+                            RefreshFontColor(dblRow, idx.PerPL, ofColor)
+                            RefreshTextMatrix(dblRow, idx.PerPL, Format(CDbl(objInfo.ProfitLossPercent), "#,##0.00"))
                         Case ColType.Sell
                             ofColor = GetCompareColor(0, objInfo.SellPL)
-                            RefreshFontColor(dblRow, 8, ofColor)
-                            RefreshTextMatrix(dblRow, 8, objInfo.SellPL)
+                            RefreshFontColor(dblRow, idx.PL, ofColor)
+                            RefreshTextMatrix(dblRow, idx.PL, objInfo.SellPL)
 
                             ofColor = GetCompareColor(0, objInfo.SellPerPL)
-                            RefreshFontColor(dblRow, 9, ofColor)
-                            RefreshTextMatrix(dblRow, 9, Format(CDbl(objInfo.SellPerPL), "#,##0.00"))
+                            RefreshFontColor(dblRow, idx.PerPL, ofColor)
+                            RefreshTextMatrix(dblRow, idx.PerPL, Format(CDbl(objInfo.SellPerPL), "#,##0.00"))
                     End Select
 
                 End If
@@ -473,25 +473,25 @@ Partial Public Class wcPortfolioSet
                     oListOfSymbols.Symbols(intCalRow) = objInfo
                     RaiseEvent ItemChange(0, "", objInfo.Symbol, objInfo.Price, objInfo.Qty, objInfo.SellPrice, objInfo.SellQty, objInfo.Lower, objInfo.Upper, Vat, CostMargin)
 
-                    RefreshFontColor(dblRow, 4, oValueColor)
-                    RefreshTextMatrix(dblRow, 4, objInfo.Cost)
+                    RefreshFontColor(dblRow, idx.Cost, oValueColor)
+                    RefreshTextMatrix(dblRow, idx.Cost, objInfo.Cost)
                     Select Case eColumnType
                         Case ColType.Last
                             ofColor = GetCompareColor(0, objInfo.ProfitLoss)
-                            RefreshFontColor(dblRow, 8, ofColor)
-                            RefreshTextMatrix(dblRow, 8, objInfo.ProfitLoss)
+                            RefreshFontColor(dblRow, idx.PL, ofColor)
+                            RefreshTextMatrix(dblRow, idx.PL, objInfo.ProfitLoss)
 
                             ofColor = GetCompareColor(0, objInfo.ProfitLossPercent)
-                            RefreshFontColor(dblRow, 9, ofColor)
-                            RefreshTextMatrix(dblRow, 9, Format(CDbl(objInfo.ProfitLossPercent), "#,##0.00"))
+                            RefreshFontColor(dblRow, idx.PerPL, ofColor)
+                            RefreshTextMatrix(dblRow, idx.PerPL, Format(CDbl(objInfo.ProfitLossPercent), "#,##0.00"))
                         Case ColType.Sell
                             ofColor = GetCompareColor(0, objInfo.SellPL)
-                            RefreshFontColor(dblRow, 8, ofColor)
-                            RefreshTextMatrix(dblRow, 8, objInfo.SellPL)
+                            RefreshFontColor(dblRow, idx.PL, ofColor)
+                            RefreshTextMatrix(dblRow, idx.PL, objInfo.SellPL)
 
                             ofColor = GetCompareColor(0, objInfo.SellPerPL)
-                            RefreshFontColor(dblRow, 9, ofColor)
-                            RefreshTextMatrix(dblRow, 9, Format(CDbl(objInfo.SellPerPL), "#,##0.00"))
+                            RefreshFontColor(dblRow, idx.PerPL, ofColor)
+                            RefreshTextMatrix(dblRow, idx.PerPL, Format(CDbl(objInfo.SellPerPL), "#,##0.00"))
                     End Select
                 End If
             Next
@@ -612,17 +612,17 @@ Partial Public Class wcPortfolioSet
             ' becomes 1234.57 before it is shown.
             dblNewPrice = dblNewPrice.ToString("#,##0.00")
 
-            RefreshFontColor(oSymbol.Row, 6, oNormalColor)
-            RefreshTextMatrix(oSymbol.Row, 6, dblNewPrice)
+            RefreshFontColor(oSymbol.Row, idx.SellPrice, oNormalColor)
+            RefreshTextMatrix(oSymbol.Row, idx.SellPrice, dblNewPrice)
 
             If eColumnType = ColType.Sell Then
-                RefreshFontColor(oSymbol.Row, 7, GetCompareColor(0, oSymbol.SellChg))
-                RefreshTextMatrix(oSymbol.Row, 7, Format(CDbl(oSymbol.SellChg), "#,##0.00"))
+                RefreshFontColor(oSymbol.Row, idx.PortChg, GetCompareColor(0, oSymbol.SellChg))
+                RefreshTextMatrix(oSymbol.Row, idx.PortChg, Format(CDbl(oSymbol.SellChg), "#,##0.00"))
             End If
 
             pvtColor = GetCompareColor(0, oSymbol.SellPerPL)
-            RefreshFontColor(oSymbol.Row, 9, pvtColor)
-            RefreshTextMatrix(oSymbol.Row, 9, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
+            RefreshFontColor(oSymbol.Row, idx.PerPL, pvtColor)
+            RefreshTextMatrix(oSymbol.Row, idx.PerPL, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub CalCulateNewPrice ", ex.Message)

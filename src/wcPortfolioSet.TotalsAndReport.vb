@@ -32,13 +32,13 @@ Partial Public Class wcPortfolioSet
 
             Dim oColor As Color = GetCompareColor(0, oSymbol.SellPL)
 
-            RefreshFontColor(oSymbol.Row, 8, oColor)
-            RefreshTextMatrix(oSymbol.Row, 8, oSymbol.SellPL)
+            RefreshFontColor(oSymbol.Row, idx.PL, oColor)
+            RefreshTextMatrix(oSymbol.Row, idx.PL, oSymbol.SellPL)
 
             oColor = GetCompareColor(0, oSymbol.SellPerPL)
 
-            RefreshFontColor(oSymbol.Row, 9, oColor)
-            RefreshTextMatrix(oSymbol.Row, 9, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
+            RefreshFontColor(oSymbol.Row, idx.PerPL, oColor)
+            RefreshTextMatrix(oSymbol.Row, idx.PerPL, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
 
             ' Each Cal call must come before reading its total, or the total misses the row just
             ' changed.
@@ -154,19 +154,19 @@ Partial Public Class wcPortfolioSet
             ' header cells are written.
             For k As Byte = 1 To arrColName.Length - 1
                 If Me.ColumnType = ColType.Last Then
-                    If k <> 6 Then
+                    If k <> idx.SellPrice Then
                         newstr = arrColName(k)
                     End If
                     TypeinReport = "(LAST)"
                 ElseIf Me.ColumnType = ColType.Sell Then
-                    If k <> 5 Then
+                    If k <> idx.Last Then
                         newstr = arrColName(k)
                     End If
                     TypeinReport = "(SELL)"
                 End If
                 If newstr <> "" Then
                     ' P/L and %P/L are tagged with the mode their figures come from.
-                    If k = 8 Or k = 9 Then newstr = newstr & TypeinReport
+                    If k = idx.PL Or k = idx.PerPL Then newstr = newstr & TypeinReport
 
                     newstr = PackString(newstr.ToUpper, PackText)
                     strData = strData & newstr & vbTab
@@ -384,8 +384,8 @@ Partial Public Class wcPortfolioSet
             oListOfSymbols.Symbols(CInt(intIndex)) = oSymbol
 
             If Me.eColumnType = ColType.Sell Then
-                RefreshFontColor(oSymbol.Row, 7, GetCompareColor(0, oSymbol.SellChg))
-                RefreshTextMatrix(oSymbol.Row, 7, oSymbol.SellChg)
+                RefreshFontColor(oSymbol.Row, idx.PortChg, GetCompareColor(0, oSymbol.SellChg))
+                RefreshTextMatrix(oSymbol.Row, idx.PortChg, oSymbol.SellChg)
             End If
 
 
@@ -417,10 +417,10 @@ Partial Public Class wcPortfolioSet
             PerPLSell = oListOfSymbols.TotalPerPLSell
 
             tstxtTotalCost.Text = Format(TotalCost, "#,##0.00")
-            RefreshFontColor(intCurRow, 3, oVolumeColor)
-            RefreshFontColor(intCurRow, 4, oValueColor)
-            RefreshTextMatrix(intCurRow, 3, decQty)
-            RefreshTextMatrix(intCurRow, 4, oSymbol.Cost)
+            RefreshFontColor(intCurRow, idx.Qty, oVolumeColor)
+            RefreshFontColor(intCurRow, idx.Cost, oValueColor)
+            RefreshTextMatrix(intCurRow, idx.Qty, decQty)
+            RefreshTextMatrix(intCurRow, idx.Cost, oSymbol.Cost)
 
             RaiseEvent ItemChange(0, intCurRow - 2, _
                                     oSymbol.Symbol, _
@@ -437,13 +437,13 @@ Partial Public Class wcPortfolioSet
 
                     Dim oColor As Color = GetCompareColor(0, oSymbol.ProfitLoss)
 
-                    RefreshFontColor(intCurRow, 8, oColor)
-                    RefreshTextMatrix(intCurRow, 8, oSymbol.ProfitLoss)
+                    RefreshFontColor(intCurRow, idx.PL, oColor)
+                    RefreshTextMatrix(intCurRow, idx.PL, oSymbol.ProfitLoss)
 
                     oColor = GetCompareColor(0, oSymbol.ProfitLossPercent)
 
-                    RefreshFontColor(intCurRow, 9, oColor)
-                    RefreshTextMatrix(intCurRow, 9, Format(CDbl(oSymbol.ProfitLossPercent), "#,##0.00"))
+                    RefreshFontColor(intCurRow, idx.PerPL, oColor)
+                    RefreshTextMatrix(intCurRow, idx.PerPL, Format(CDbl(oSymbol.ProfitLossPercent), "#,##0.00"))
 
                     tstxtTotalPL.Text = Format(PLLast, "#,##0.00")
                     tstxtTotalPPL.Text = Format(PerPLLast, "#,##0.00")
@@ -452,13 +452,13 @@ Partial Public Class wcPortfolioSet
 
                     Dim oColor As Color = GetCompareColor(0, oSymbol.SellPL)
 
-                    RefreshFontColor(intCurRow, 8, oColor)
-                    RefreshTextMatrix(intCurRow, 8, oSymbol.SellPL)
+                    RefreshFontColor(intCurRow, idx.PL, oColor)
+                    RefreshTextMatrix(intCurRow, idx.PL, oSymbol.SellPL)
 
                     oColor = GetCompareColor(0, oSymbol.SellPerPL)
 
-                    RefreshFontColor(intCurRow, 9, oColor)
-                    RefreshTextMatrix(intCurRow, 9, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
+                    RefreshFontColor(intCurRow, idx.PerPL, oColor)
+                    RefreshTextMatrix(intCurRow, idx.PerPL, Format(CDbl(oSymbol.SellPerPL), "#,##0.00"))
 
                     tstxtTotalPL.Text = Format(PLSell, "#,##0.00")
                     tstxtTotalPPL.Text = Format(PerPLSell, "#,##0.00")
@@ -521,9 +521,9 @@ Partial Public Class wcPortfolioSet
             ' is stored but not shown.
             If eColumnType = ColType.Last Then
 
-                RefreshFontColor(oSymbol.Row, 5, ChangeColor)
-                RefreshFontColor(oSymbol.Row, 7, PortColor)
-                RefreshTextMatrix(oSymbol.Row, 7, ChangePort)
+                RefreshFontColor(oSymbol.Row, idx.Last, ChangeColor)
+                RefreshFontColor(oSymbol.Row, idx.PortChg, PortColor)
+                RefreshTextMatrix(oSymbol.Row, idx.PortChg, ChangePort)
 
                 ' CalCulateTotal works on the symbol at intCurRow - 2, not on index, so this call
                 ' only updates the right row when intCurRow already points at the grid row of
