@@ -265,7 +265,7 @@ Partial Public Class wcPortfolioSet
                 Else
                     ' Rejected text is replaced by the value held in dblVat, and Vat is not
                     ' assigned.
-                    strNewValueText = CDbl(dblVat).ToString("#,##0.00")
+                    strNewValueText = dblVat.ToString("#,##0.00")
                     VatToolStripTextBox.Text = strNewValueText
 
                 End If
@@ -290,7 +290,7 @@ Partial Public Class wcPortfolioSet
                     CostMarginToolStripTextBox.Text = strNewValueText
                     CostMargin = CDbl(strNewValueText)
                 Else
-                    strNewValueText = CDbl(dblCM).ToString("#,##0.0000")
+                    strNewValueText = dblCM.ToString("#,##0.0000")
                     CostMarginToolStripTextBox.Text = strNewValueText
                 End If
             End If
@@ -427,8 +427,8 @@ Partial Public Class wcPortfolioSet
                         tbSellPrice.Visible = False
 
                         'update when change volume
-                        oListOfSymbols.Symbols(intIndex).SellPrice = CStr(strValue)
-                        oListOfSymbols.Symbols(intIndex).SellQty = CStr(strVolumn)
+                        oListOfSymbols.Symbols(intIndex).SellPrice = strValue
+                        oListOfSymbols.Symbols(intIndex).SellQty = strVolumn
 
                         CalCulateTotalSell(strVolumn, strValue)
                         If eColumnType = ColType.Sell Then
@@ -496,7 +496,7 @@ Partial Public Class wcPortfolioSet
 
                             Dim oSymbol As clsSymbol = oListOfSymbols.Symbols.Item(intIndex)
                             oSymbol.SellQty = 0
-                            oSymbol.SellPrice = CStr(strValue)
+                            oSymbol.SellPrice = strValue
                             oListOfSymbols.Symbols(intIndex) = oSymbol
 
                             CalCulateTotalSell(0, strValue)
@@ -505,8 +505,8 @@ Partial Public Class wcPortfolioSet
                             tbSellPrice.Visible = False
 
                             Dim oSymbol As clsSymbol = oListOfSymbols.Symbols.Item(intIndex)
-                            oSymbol.SellQty = CStr(strVolumn)
-                            oSymbol.SellPrice = CStr(strValue)
+                            oSymbol.SellQty = strVolumn
+                            oSymbol.SellPrice = strValue
                             oListOfSymbols.Symbols(intIndex) = oSymbol
 
                             CalCulateTotalSell(strVolumn, strValue)

@@ -146,7 +146,7 @@ Partial Public Class wcPortfolioSet
                                 oGridlist.TextMatrix(oSymbol.Row, idx.PL) = dblSellPL
                                 oColor = GetCompareColor(0, dblSellPerPL)
                                 oGridlist.ForeColorMatrix(oSymbol.Row, idx.PerPL) = oColor
-                                oGridlist.TextMatrix(oSymbol.Row, idx.PerPL) = Format(CDbl(dblSellPerPL), "#,##0.00")
+                                oGridlist.TextMatrix(oSymbol.Row, idx.PerPL) = Format(dblSellPerPL, "#,##0.00")
                             End If
 
                             byLine = CByte(byLine + 1)

@@ -617,7 +617,7 @@ Partial Public Class wcPortfolioSet
 
             If eColumnType = ColType.Sell Then
                 RefreshFontColor(oSymbol.Row, idx.PortChg, GetCompareColor(0, oSymbol.SellChg))
-                RefreshTextMatrix(oSymbol.Row, idx.PortChg, Format(CDbl(oSymbol.SellChg), "#,##0.00"))
+                RefreshTextMatrix(oSymbol.Row, idx.PortChg, Format(oSymbol.SellChg, "#,##0.00"))
             End If
 
             pvtColor = GetCompareColor(0, oSymbol.SellPerPL)
