@@ -3,7 +3,6 @@
 ' to standard output.
 '
 ' Usage: Example.exe [URL] [PORTFOLIO FILE]   (URL defaults to http://127.0.0.1:8080/)
-Imports prjPortfolioSet
 
 Public Module Program
 

@@ -3,7 +3,6 @@
 ' stubs/QuoteServer serves that method on this machine.
 Imports System.ComponentModel
 Imports System.Net
-Imports System.Threading
 Imports System.Web.Services
 Imports System.Web.Services.Description
 Imports System.Web.Services.Protocols

@@ -6,7 +6,6 @@ Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports System.Threading
-Imports prjPortfolioSet
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 

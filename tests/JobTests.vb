@@ -1,5 +1,4 @@
 ' One test a job of shared/JOBS.md, through wcPortfolioSet hosted on a Form as the example does.
-Imports prjPortfolioSet
 
 Public Class JobTests
 

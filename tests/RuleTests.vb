@@ -1,6 +1,5 @@
 ' The rules the jobs rest on (clsSymbol, clsListOfSymbols, mdlFunctions) and the error paths the
 ' control checks.
-Imports prjPortfolioSet
 
 Public Class RuleTests
 
